@@ -633,4 +633,10 @@ Partial Module CreateTables
         End Try
     End Sub
 
+    ''' <summary>
+    ''' ADAttributeDesc starts empty: its rows come from the schema of each inventoried forest,
+    ''' through UpdateTADAttributeDesc.
+    ''' </summary>
+    Public Sub InicializeTADAttributeDesc()
+    End Sub
 End Module

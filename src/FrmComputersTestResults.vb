@@ -121,16 +121,16 @@ Public Class FrmComputersTestResults
             SetCueText(TxtBoxTextToFind, "Search Results...")
             LoadFormControlsToolTips()
             '************************************************************************************************************************************
-            DoubleBuffered(PnlTestResults, True)
-            DoubleBuffered(SplitContainerTestResults, True)
-            DoubleBuffered(SplitContainerTestResults.Panel1, True)
-            DoubleBuffered(SplitContainerTestResults.Panel2, True)
+            Extensions.DoubleBuffered(PnlTestResults, True)
+            Extensions.DoubleBuffered(SplitContainerTestResults, True)
+            Extensions.DoubleBuffered(SplitContainerTestResults.Panel1, True)
+            Extensions.DoubleBuffered(SplitContainerTestResults.Panel2, True)
 
-            DoubleBuffered(SplitContainerComputersInformation, True)
-            DoubleBuffered(SplitContainerComputersInformation.Panel1, True)
-            DoubleBuffered(lvComputerInformation, True)
-            DoubleBuffered(SplitContainerComputersInformation.Panel2, True)
-            DoubleBuffered(lvComputerSPNInfo, True)
+            Extensions.DoubleBuffered(SplitContainerComputersInformation, True)
+            Extensions.DoubleBuffered(SplitContainerComputersInformation.Panel1, True)
+            Extensions.DoubleBuffered(lvComputerInformation, True)
+            Extensions.DoubleBuffered(SplitContainerComputersInformation.Panel2, True)
+            Extensions.DoubleBuffered(lvComputerSPNInfo, True)
 
 
             ' Glyphs are drawn at 64 px and the image list scales them to 22 px. Each image's

@@ -14,14 +14,6 @@ Imports Microsoft.VisualBasic.CompilerServices
 Partial Public Class FrmUsersTestResults
     Inherits Form
 
-    Private Const EM_SETCUEBANNER As Integer = &H1501
-
-    ''' <summary>
-    ''' EM_SETCUEBANNER expects a wide string, hence the LPWStr marshalling.
-    ''' </summary>
-    <DllImport("user32.dll", EntryPoint:="SendMessage", CharSet:=CharSet.Auto)>
-    Private Shared Function SendMessage(hWnd As IntPtr, msg As Integer, wParam As Integer, <MarshalAs(UnmanagedType.LPWStr)> lParam As String) As Integer
-    End Function
 
     ''' <summary>
     ''' strTextToSearch is compared as given against upper-cased node text, so it must already be

@@ -3063,4 +3063,34 @@ Partial Public Class FrmUsersTestResults
         End Try
     End Sub
 
+    ''' <summary>
+    ''' The period key ("YYYY", "YYYY-MM", "YYYY-MM-DD" or "YYYY-MM-DD-HH") and the failed logon
+    ''' entry that the FindIndex predicates below compare against.
+    ''' </summary>
+    Public strStartTimeString As String = ""
+    Public objClFailedLogOn_Information As ClassFailedLogOnUserInformation
+
+    Public Function FindIndexByYear(ByVal objClFailedLogOnByYear As ClassFailedLogOnByYear) As Boolean
+        Return objClFailedLogOnByYear.FailedLogOnByYear = strStartTimeString
+    End Function
+
+    Public Function FindIndexByYearMonth(ByVal objClFailedLogOnByYearMonth As ClassFailedLogOnByYearMonth) As Boolean
+        Return objClFailedLogOnByYearMonth.FailedLogOnByYearMonth = strStartTimeString
+    End Function
+
+    Public Function FindIndexByYearMonthDay(ByVal objClFailedLogOnByYearMonthDay As ClassFailedLogOnByYearMonthDay) As Boolean
+        Return objClFailedLogOnByYearMonthDay.FailedLogOnByYearMonthDay = strStartTimeString
+    End Function
+
+    Public Function FindIndexByYearMonthDayHour(ByVal objClFailedLogOnByYearMonthDayHour As ClassFailedLogOnByYearMonthDayHour) As Boolean
+        Return objClFailedLogOnByYearMonthDayHour.FailedLogOnByYearMonthDayHour = strStartTimeString
+    End Function
+
+    ''' <summary>
+    ''' The failed logon entry carries the user's ObjectGUID, not a SID, so the user is found by it.
+    ''' </summary>
+    Public Function FindObjectIndexBySID(ByVal objClUserAttributes As ClassUserAttributes) As Boolean
+        Return objClUserAttributes.ObjectGUID = objClFailedLogOn_Information.ObjectGUID
+    End Function
+
 End Class

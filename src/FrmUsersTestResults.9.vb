@@ -2,16 +2,6 @@ Imports System.Reflection
 Partial Public Class FrmUsersTestResults
     Inherits System.Windows.Forms.Form
 
-    Private DblLVCol1Width As Double
-    Private DblLVCol2Width As Double
-    Private DblLVCol3Width As Double
-    Private DblLVCol4Width As Double
-    Private DblLVCol5Width As Double
-    Private DblLVCol6Width As Double
-    Private DblLVCol7Width As Double
-    Private DblLVCol8Width As Double
-    Private DblLVCol9Width As Double
-    Private DblLVCol10Width As Double
     ''' <summary>
     ''' Call this before the first PutInfoInLV. It rebuilds the columns so their order matches the
     ''' sub-item order PutInfoInLV adds: GUID, #, SAM, Name, E-Mail, Last Logon, first extra, second

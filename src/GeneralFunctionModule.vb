@@ -680,6 +680,7 @@ Module GeneralFunctionModule
                                     ", MAX(IIF(UPPER(AN.name)=UPPER('LASTLOGON'),(SELECT VALUE FROM AttributeValue WHERE A.IDValue=AttributeValue.IDValue),'')) AS LASTLOGON " &
                                     ", MAX(IIF(UPPER(AN.name)=UPPER('LASTLOGONTIMESTAMP'),(SELECT VALUE FROM AttributeValue WHERE A.IDValue=AttributeValue.IDValue),'')) AS LASTLOGONTIMESTAMP " &
                                     ", MAX(IIF(UPPER(AN.name)=UPPER('NAME'),(SELECT VALUE FROM AttributeValue WHERE A.IDValue=AttributeValue.IDValue),'')) AS NAME " &
+                                    ", MAX(IIF(UPPER(AN.name)=UPPER('DISTINGUISHEDNAME'),(SELECT VALUE FROM AttributeValue WHERE A.IDValue=AttributeValue.IDValue),'')) AS DISTINGUISHEDNAME " &
                                     "FROM Inventory I " &
                                     vbTab & "INNER JOIN Forest F ON (I.IDInventory = F.IDInventory) " &
                                     vbTab & "INNER JOIN Domain D ON (F.IDForest = D.IDForest) " &
@@ -696,7 +697,8 @@ Module GeneralFunctionModule
                                     vbTab & "UPPER('BADPWDCOUNT'), " &
                                     vbTab & "UPPER('LASTLOGON'), " &
                                     vbTab & "UPPER('LASTLOGONTIMESTAMP'), " &
-                                    vbTab & "UPPER('NAME'))) " &
+                                    vbTab & "UPPER('NAME'), " &
+                                    vbTab & "UPPER('DISTINGUISHEDNAME'))) " &
                                     "GROUP BY O.ObjectGUID, DC.Name " &
                                     "ORDER BY UPPER(O.Name); "
 
@@ -738,6 +740,7 @@ Module GeneralFunctionModule
                                                         .IDAdObject = sqlReader.GetInt32(0),
                                                         .ObjectGUID = sqlReader.GetString(1),
                                                         .DCNAME = sqlReader.GetString(2),
+                                                        .DISTINGUISHEDNAME = sqlReader.GetString(8),
                                                         .BADPASSWORDTIME_IN_DC = sqlReader.GetString(3),
                                                         .BADPWDCOUNT_IN_DC = Convert.ToInt32(sqlReader.GetDouble(4)),
                                                         .LASTLOGON_IN_DC = GetLastLogOn(sqlReader.GetString(5), sqlReader.GetString(6))
@@ -787,6 +790,7 @@ Module GeneralFunctionModule
                         lstClFailedLogOnUserInformation = New List(Of ClassFailedLogOnUserInformation)
                         clFailedLogOnByYearMonth = New ClassFailedLogOnByYearMonth With {
                                                        .FailedLogOnByYearMonth = strFailedLogOnByMonth,
+                                                       .FailedLogOnByYear = strFailedLogOnByYear,
                                                        .FailedLogOn_Year = strFailedLogOnByYear,
                                                        .FailedLogOn_Month = strFailedLogOnByYEAR_MONTH,
                                                        .intNumberOfAccounts = 1,
@@ -812,6 +816,7 @@ Module GeneralFunctionModule
                         lstClFailedLogOnUserInformation = New List(Of ClassFailedLogOnUserInformation)
                         clFailedLogOnByYearMonth_In_Day = New ClassFailedLogOnByYearMonthDay With {
                                                        .FailedLogOnByYearMonthDay = strFailedLogOnByDay,
+                                                       .FailedLogOnByYearMonth = strFailedLogOnByMonth,
                                                        .FailedLogOn_Year = strFailedLogOnByYear,
                                                        .FailedLogOn_Month = strFailedLogOnByYEAR_MONTH,
                                                        .FailedLogOn_Day = strFailedLogOnByYEAR_MONTH_DAY,
@@ -839,6 +844,7 @@ Module GeneralFunctionModule
                         lstClFailedLogOnUserInformation = New List(Of ClassFailedLogOnUserInformation)
                         clFailedLogOnByYearMonth_In_Day_Hour = New ClassFailedLogOnByYearMonthDayHour With {
                                                        .FailedLogOnByYearMonthDayHour = strFailedLogOnByTime,
+                                                       .FailedLogOnByYearMonthDay = strFailedLogOnByDay,
                                                        .FailedLogOn_Year = strFailedLogOnByYear,
                                                        .FailedLogOn_Month = strFailedLogOnByYEAR_MONTH,
                                                        .FailedLogOn_Day = strFailedLogOnByYEAR_MONTH_DAY,

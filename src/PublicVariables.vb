@@ -76,6 +76,16 @@ Public Module PublicVariables
     Public IntMinimumRiskLevelToPresentInReport As Integer = 3
 
     Public strExecutionStatus As String = ""
+    Public strFunction As String = "Function"
+    Public strProcedure As String = "Procedure"
+    ''' <summary>
+    ''' GetApplicationOperatingMode gives 0 Standard, 1 Trial or this FREE mode.
+    ''' </summary>
+    Public intAppMode_FREE As Integer = 2
+    ''' <summary>
+    ''' The mode read at start; the inventory's Trial limit depends on it.
+    ''' </summary>
+    Public intApplicationOperatingMode As Integer = 2
 
     Public strPublicLicenseKey As String = "MFkwEwWKDyHJnv6XMOCCBjKNjh2JXQfFXpGTM/bLSU3cJVeidxwBVwIVcHd7QX8+K/prTh3VeMFJzu27c7AS+/g4SG2ihuqYM+BjClqwTVXi4mme+tabo8CDqV=="
 
@@ -399,6 +409,7 @@ Public Module PublicVariables
     End Class
     Public Class ClassFailedLogOnByYearMonth
         Public FailedLogOnByYearMonth As String
+        Public FailedLogOnByYear As String
         Public FailedLogOn_Year As String
         Public FailedLogOn_Month As String
         Public intNumberOfAccounts As Integer
@@ -407,6 +418,7 @@ Public Module PublicVariables
     End Class
     Public Class ClassFailedLogOnByYearMonthDay
         Public FailedLogOnByYearMonthDay As String
+        Public FailedLogOnByYearMonth As String
         Public FailedLogOn_Year As String
         Public FailedLogOn_Month As String
         Public FailedLogOn_Day As String
@@ -420,6 +432,7 @@ Public Module PublicVariables
     ''' </summary>
     Public Class ClassFailedLogOnByYearMonthDayHour
         Public FailedLogOnByYearMonthDayHour As String
+        Public FailedLogOnByYearMonthDay As String
         Public FailedLogOn_Year As String
         Public FailedLogOn_Month As String
         Public FailedLogOn_Day As String
@@ -437,6 +450,7 @@ Public Module PublicVariables
         Public IDAdObject As Integer
         Public ObjectGUID As String
         Public DCNAME As String
+        Public DISTINGUISHEDNAME As String
         Public BADPASSWORDTIME_IN_DC As String
         Public BADPWDCOUNT_IN_DC As Integer
         Public LASTLOGON_IN_DC As String
