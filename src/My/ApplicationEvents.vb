@@ -20,8 +20,8 @@ Public Module ApplicationStart
     ''' </summary>
     Public Sub OpenApplicationData(ByVal strApplicationPath As String)
         strAppPath = strApplicationPath
-        strDBPath = strAppPath & "\ADSecurityAssessmentAndAudit.db"
-        strReportPath = strAppPath & "\Reports"
+        strDBPath = Path.Combine(strAppPath, "ADSecurityAssessmentAndAudit.db")
+        strReportPath = Path.Combine(strAppPath, "Reports")
         Directory.CreateDirectory(strReportPath)
 
         Dim strDBKey As String = ""
