@@ -44,18 +44,19 @@ Public Class FrmApplicationInformation
             llblLicences.TabIndex = 0
             llblLicences.TabStop = True
 
-            ' The link offsets below depend on this exact text, including the blank line between
-            ' entries.
-            llblLicences.Text = "DocumentFormat.OpenXml 2.19.0 by Microsoft under MIT License." & vbLf & vbLf
-            llblLicences.Text += "FontAwesome.Sharp 6.3.0 by Awesome Incremented and Contributors under Apache-2.0 license." & vbLf & vbLf
-            llblLicences.Text += "SourceGrid 4.4.0 by Davide Icardi and Darius Damalakas under SourceGrid LICENSE (MIT style)." & vbLf & vbLf
-            llblLicences.Text += "SpreadsheetLight 3.5.0 by Vincent Tan under MIT License." & vbLf & vbLf
-            llblLicences.Text += "Stub.System.Data.SQLite.Core.NetFramework 1.0.117 by SQLite Development Team under Public Domain." & vbLf & vbLf
-            llblLicences.Text += "System.Data.SQLite.Core 1.0.117 by SQLite Development Team under Public Domain." & vbLf & vbLf
+            ' The link offsets below depend on this exact text, including the line break between
+            ' entries. One vbCrLf per entry: Mono's LinkLabel cannot lay out the pieces that blank
+            ' lines add to these fourteen links.
+            llblLicences.Text = "DocumentFormat.OpenXml 2.19.0 by Microsoft under MIT License." & vbCrLf
+            llblLicences.Text += "FontAwesome.Sharp 6.3.0 by Awesome Incremented and Contributors under Apache-2.0 license." & vbCrLf
+            llblLicences.Text += "SourceGrid 4.4.0 by Davide Icardi and Darius Damalakas under SourceGrid LICENSE (MIT style)." & vbCrLf
+            llblLicences.Text += "SpreadsheetLight 3.5.0 by Vincent Tan under MIT License." & vbCrLf
+            llblLicences.Text += "Stub.System.Data.SQLite.Core.NetFramework 1.0.117 by SQLite Development Team under Public Domain." & vbCrLf
+            llblLicences.Text += "System.Data.SQLite.Core 1.0.117 by SQLite Development Team under Public Domain." & vbCrLf
             llblLicences.Text += "System.Drawing.Common 7.0.0 by Microsoft under MIT License."
 
             ' Each link is a start offset and a length into the text built above, counted in
-            ' characters with each vbLf & vbLf adding 2. For example, "DocumentFormat.OpenXml"
+            ' characters with each vbCrLf adding 2. For example, "DocumentFormat.OpenXml"
             ' runs 0–21 (22 chars) and "MIT License" starts at 49. That line ends at 61, so the
             ' next line starts at 63. Changing any text above shifts every later offset.
             llblLicences.Links.Add(0, 22, "https://github.com/dotnet/Open-XML-SDK")
@@ -64,7 +65,7 @@ Public Class FrmApplicationInformation
             llblLicences.Links.Add(63, 17, "https://github.com/awesome-inc/FontAwesome.Sharp")
             llblLicences.Links.Add(133, 18, "https://github.com/awesome-inc/FontAwesome.Sharp/blob/main/LICENSE")
 
-            llblLicences.Links.Add(153, 11, "https://github.com/siemens/sourcegrid")
+            llblLicences.Links.Add(154, 10, "https://github.com/siemens/sourcegrid")
             llblLicences.Links.Add(215, 18, "https://github.com/siemens/sourcegrid/blob/master/LICENSE")
 
             llblLicences.Links.Add(248, 16, "https://spreadsheetlight.com/")

@@ -3,6 +3,32 @@ Imports SpreadsheetLight
 Partial Module UsersExecutiveSummary
 
     ''' <summary>
+    ''' Risk levels as SetRiskColorInCell colours them.
+    ''' </summary>
+    Public Enum enumRisk
+        VeryLow = 1
+        Low = 2
+        Medium = 3
+        High = 4
+        VeryHigh = 5
+    End Enum
+
+    ''' <summary>
+    ''' Sheet positions: Executive Summary 1, Forest 2, Users 3, Groups 4, Computers 5,
+    ''' Organizational Units 6 and Exchange Devices 7.
+    ''' </summary>
+    Public Enum enumWorksheetArrangement
+        UserExecutiveSummary = 3
+    End Enum
+
+    ''' <summary>
+    ''' The first column of the report title, as the other sheets' headers use.
+    ''' </summary>
+    Public Enum enumTextReportTitleRow
+        UserExecutiveSummary = 1
+    End Enum
+
+    ''' <summary>
     ''' Builds the user summary sheet. The header goes on row 4, then one row per user finding from
     ''' row 5 on, with label, risk, account count and risk description in columns A to D. A finding
     ''' with a nonzero count also gets a numbered detail report "U(n)" and a link in column A. After

@@ -160,6 +160,8 @@ Namespace SpreadsheetLight
             Const EmuPerPixel As Long = 9525
             Const EmuPerPoint As Long = 12700
             Dim drawing As New Xdr.WorksheetDrawing
+            drawing.AddNamespaceDeclaration("a", "http://schemas.openxmlformats.org/drawingml/2006/main")
+            drawing.AddNamespaceDeclaration("r", "http://schemas.openxmlformats.org/officeDocument/2006/relationships")
             Dim id As UInteger = 1
             For Each picture As SLPicture In sheet.Pictures
                 Dim imagePart As ImagePart = drawingsPart.AddImagePart(picture.ImageType)

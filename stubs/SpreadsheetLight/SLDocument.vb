@@ -239,7 +239,7 @@ Namespace SpreadsheetLight
                     End If
                     width = Math.Max(width, characters * factor + 2)
                 Next
-                If width > 0 Then current.ColumnWidths(column) = Math.Min(width, 255)
+                If width > 0 Then current.ColumnWidths(column) = Math.Round(Math.Min(width, 255), 2)
             Next
         End Sub
 
@@ -290,6 +290,7 @@ Namespace SpreadsheetLight
 
         ' The address is a place in the workbook, such as 'Sheet Name'!A1.
         Public Function InsertHyperlink(rowIndex As Integer, columnIndex As Integer, hyperlinkType As SLHyperlinkTypeValues, address As String) As Boolean
+            ' The linked cell exists in the sheet even when it has no value yet.
             current.GetCell(rowIndex, columnIndex)
             current.Hyperlinks(CellReference(rowIndex, columnIndex)) = address
             Return True

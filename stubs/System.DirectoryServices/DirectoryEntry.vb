@@ -81,7 +81,7 @@ Namespace System.DirectoryServices
             If isRootDse Then
                 found = Ds.RootDse(Connection)
             Else
-                Dim entries As List(Of LdapEntry) = Ds.Search(Connection, SearchBase(), LdapConnection.SCOPE_BASE, "(objectClass=*)", {"*", "nTSecurityDescriptor"}, False, True)
+                Dim entries As List(Of LdapEntry) = Ds.Search(Connection, SearchBase(), LdapConnection.SCOPE_BASE, "(objectClass=*)", {"*", "nTSecurityDescriptor"}, 0, True)
                 found = If(entries.Count > 0, entries(0), Nothing)
             End If
             If found Is Nothing Then Throw New DirectoryServicesCOMException("There is no such object on the server.", &H80072030, Nothing)

@@ -23,6 +23,8 @@ Namespace System.DirectoryServices
         Public Property SearchRoot As DirectoryEntry
         Public Property Filter As String = "(objectClass=*)"
         Public Property SearchScope As SearchScope = SearchScope.Subtree
+        ''' <summary>Entries a page; FindAll always pages, 1000 a page when this is 0.</summary>
+        Public Property PageSize As Integer
 
         Public Function FindOne() As SearchResult
             Dim results As SearchResultCollection = FindAll()
@@ -30,12 +32,12 @@ Namespace System.DirectoryServices
             Return results(0)
         End Function
 
-        ''' <summary>Every match, paged; referrals are not followed.</summary>
+        ''' <summary>Every match, page by page; referrals are not followed.</summary>
         Public Function FindAll() As SearchResultCollection
             Dim c As DsConnection = SearchRoot.Connection
             Dim schema As Dictionary(Of String, AttributeSyntax) = Ds.Schema(c)
             Dim results As New SearchResultCollection
-            For Each found As LdapEntry In Ds.Search(c, SearchRoot.SearchBase(), CInt(SearchScope), Filter, {"*"}, True)
+            For Each found As LdapEntry In Ds.Search(c, SearchRoot.SearchBase(), CInt(SearchScope), Filter, {"*"}, If(PageSize > 0, PageSize, 1000))
                 Dim result As New SearchResult(SearchRoot, found.DN)
                 For Each attr As LdapAttribute In found.getAttributeSet()
                     Dim syntax As AttributeSyntax = Nothing

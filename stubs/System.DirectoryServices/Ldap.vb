@@ -85,10 +85,10 @@ Namespace System.DirectoryServices
             End Select
         End Function
 
-        ''' <summary>Runs one search and returns every entry, page by page (1000 a page) when
-        ''' asked; referrals are not followed. With sd the security descriptor comes without its
+        ''' <summary>Runs one search and returns every entry, pageSize entries a page (no paging
+        ''' when 0); referrals are not followed. With sd the security descriptor comes without its
         ''' SACL, as ADSI asks for it.</summary>
-        Friend Function Search(c As DsConnection, baseDn As String, scope As Integer, filter As String, attrs As String(), paged As Boolean, Optional sd As Boolean = False) As List(Of LdapEntry)
+        Friend Function Search(c As DsConnection, baseDn As String, scope As Integer, filter As String, attrs As String(), pageSize As Integer, Optional sd As Boolean = False) As List(Of LdapEntry)
             Dim entries As New List(Of LdapEntry)
             Dim cookie As SByte() = New SByte() {}
             Try
@@ -96,7 +96,7 @@ Namespace System.DirectoryServices
                     Do
                         Dim cons As New LdapSearchConstraints With {.MaxResults = 0, .BatchSize = 0, .ReferralFollowing = False}
                         Dim controls As New List(Of LdapControl)
-                        If paged Then controls.Add(New LdapControl(PagedResultsOid, False, Encode(New Asn1Integer(1000), New Asn1OctetString(cookie))))
+                        If pageSize > 0 Then controls.Add(New LdapControl(PagedResultsOid, False, Encode(New Asn1Integer(pageSize), New Asn1OctetString(cookie))))
                         If sd Then controls.Add(New LdapControl(SdFlagsOid, False, Encode(New Asn1Integer(7))))
                         If controls.Count > 0 Then cons.setControls(controls.ToArray)
                         Dim results As LdapSearchResults = c.Conn.Search(baseDn, scope, filter, attrs, False, cons)
@@ -107,7 +107,7 @@ Namespace System.DirectoryServices
                             End Try
                         End While
                         cookie = Nothing
-                        If paged AndAlso results.ResponseControls IsNot Nothing Then
+                        If pageSize > 0 AndAlso results.ResponseControls IsNot Nothing Then
                             For Each control As LdapControl In results.ResponseControls
                                 If control.ID = PagedResultsOid Then
                                     Dim value As Asn1Sequence = DirectCast(New LBERDecoder().decode(control.getValue()), Asn1Sequence)
@@ -144,7 +144,7 @@ Namespace System.DirectoryServices
 
         ''' <summary>Reads one object (base scope); Nothing when it does not exist.</summary>
         Friend Function Read(c As DsConnection, dn As String, ParamArray attrs As String()) As LdapEntry
-            Dim entries As List(Of LdapEntry) = Search(c, dn, LdapConnection.SCOPE_BASE, "(objectClass=*)", attrs, False)
+            Dim entries As List(Of LdapEntry) = Search(c, dn, LdapConnection.SCOPE_BASE, "(objectClass=*)", attrs, 0)
             If entries.Count = 0 Then Return Nothing Else Return entries(0)
         End Function
 
@@ -243,7 +243,7 @@ Namespace System.DirectoryServices
             End SyncLock
             Dim result As New Dictionary(Of String, AttributeSyntax)(StringComparer.OrdinalIgnoreCase)
             Dim schemaDn As String = FirstValue(RootDse(c), "schemaNamingContext")
-            For Each e As LdapEntry In Search(c, schemaDn, LdapConnection.SCOPE_ONE, "(objectClass=attributeSchema)", {"lDAPDisplayName", "attributeSyntax", "oMSyntax"}, True)
+            For Each e As LdapEntry In Search(c, schemaDn, LdapConnection.SCOPE_ONE, "(objectClass=attributeSchema)", {"lDAPDisplayName", "attributeSyntax", "oMSyntax"}, 1000)
                 Dim name As String = FirstValue(e, "lDAPDisplayName")
                 If name <> "" Then result(name) = New AttributeSyntax With {.Name = name, .Syntax = FirstValue(e, "attributeSyntax"), .OmSyntax = FirstValue(e, "oMSyntax")}
             Next
@@ -320,12 +320,12 @@ Namespace System.DirectoryServices
                     filter.Append("\" & binary(i).ToString("x2"))
                 Next
                 filter.Append(")")
-                Dim hits As List(Of LdapEntry) = Search(c, domainDn, LdapConnection.SCOPE_SUB, filter.ToString, {"sAMAccountName"}, False)
+                Dim hits As List(Of LdapEntry) = Search(c, domainDn, LdapConnection.SCOPE_SUB, filter.ToString, {"sAMAccountName"}, 0)
                 If hits.Count > 0 Then
                     Dim prefix As String = "BUILTIN"
                     If sid.StartsWith("S-1-5-21-") Then
                         Dim partitions As String = "CN=Partitions," & FirstValue(root, "configurationNamingContext")
-                        prefix = FirstValue(Search(c, partitions, LdapConnection.SCOPE_ONE, "(&(objectClass=crossRef)(nCName=" & domainDn & "))", {"nETBIOSName"}, False).FirstOrDefault, "nETBIOSName")
+                        prefix = FirstValue(Search(c, partitions, LdapConnection.SCOPE_ONE, "(&(objectClass=crossRef)(nCName=" & domainDn & "))", {"nETBIOSName"}, 0).FirstOrDefault, "nETBIOSName")
                     End If
                     name = prefix & "\" & FirstValue(hits(0), "sAMAccountName")
                 End If
