@@ -1375,6 +1375,8 @@ Module ADFunctions
                         ' lockoutDuration_Seconds. All thirteen positions are overwritten, so the
                         ' extra row carries none of the source attribute's schema data.
                         lngLockoutDurationInSeconds = GetTimeFromNano(ConvertADPropertyToLong(paramADObject.Properties(strObjProperty).Value, ""), "Seconds")
+                        ' The domain's duration decides whether the accounts read after it are locked.
+                        If strObjSchemaClassName = "domainDNS" Then lngDomainLockoutDurationInSeconds = lngLockoutDurationInSeconds
 
                         lstObjPropertySyntax(0) = "lockoutDuration_Seconds"
                         lstObjPropertySyntax(1) = ""
@@ -1631,6 +1633,8 @@ Module ADFunctions
                         Else
                             lstADSchemaAttribute.Add("")                             ' Missing adminDescription and descriptions
                         End If
+                    Else
+                        lstADSchemaAttribute.Add("")                                 ' Missing adminDescription and description
                     End If
 
                     ' systemFlags Analisys

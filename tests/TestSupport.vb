@@ -15,6 +15,77 @@ Public Module TestSupport
         Return strFolder
     End Function
 
+    Private strInventoriedFolder As String
+
+    ''' <summary>
+    ''' One inventory of the stand-in DC (stubs/ad-dc), made once with the logon its settings name
+    ''' and shared by the tests that read an inventory; each call reopens that database.
+    ''' </summary>
+    Public Function StartWithInventory() As String
+        If strInventoriedFolder Is Nothing Then
+            strInventoriedFolder = StartWithNewDatabase()
+            LogIn("Secret1!", "Secret1!")
+            SetDCLogon(Environment.GetEnvironmentVariable("AD_DC_PASSWORD"))
+            Assert.True(ExecuteInventory(True), strExecutionStatus & vbLf & ErrorLogText())
+        Else
+            OpenApplicationData(strInventoriedFolder)
+            LogIn("Secret1!")
+        End If
+        lngIDInventory = GetIDInventory()
+        Return strInventoriedFolder
+    End Function
+
+    ''' <summary>
+    ''' Logs in through the login window as a user does: the first time with a new password and its
+    ''' confirmation, later with the password. Returns the captions of the message boxes it answered.
+    ''' </summary>
+    Public Function LogIn(ByVal strPassword As String, Optional ByVal strConfirmation As String = Nothing) As List(Of String)
+        Dim lstCaptions As New List(Of String)
+        Using tmrAnswer As New Timer With {.Interval = 100}
+            AddHandler tmrAnswer.Tick, Sub() AnswerMessageBoxes(lstCaptions)
+            tmrAnswer.Start()
+            Using frmLogin As New FrmUserAuthentication
+                frmLogin.Show()
+                If frmLogin.CmdBtnSavePassword.Visible Then
+                    frmLogin.TxtbNewPassword.Text = strPassword
+                    frmLogin.TxtbConfirmPassword.Text = strConfirmation
+                    frmLogin.CmdBtnSavePassword.PerformClick()
+                Else
+                    frmLogin.TxtbPassword.Text = strPassword
+                    frmLogin.CmdBtnEnter.PerformClick()
+                End If
+                Application.DoEvents()
+            End Using
+        End Using
+        Return lstCaptions
+    End Function
+
+    ''' <summary>Closes the open message boxes, keeping their captions.</summary>
+    Public Sub AnswerMessageBoxes(ByVal lstCaptions As List(Of String))
+        For Each frmOpen As Form In Application.OpenForms.Cast(Of Form).ToList()
+            If frmOpen.GetType().Name.Contains("MessageBox") Then
+                lstCaptions.Add(frmOpen.Text)
+                frmOpen.Close()
+            End If
+        Next
+    End Sub
+
+    Public Sub SetDCLogon(ByVal strPassword As String)
+        strDomainToInventory = Environment.GetEnvironmentVariable("AD_DC_DOMAIN")
+        strUserLDAPToInventory = Environment.GetEnvironmentVariable("AD_DC_USER")
+        strPasswdUserLDAPToInventory = strPassword
+    End Sub
+
+    ''' <summary>The errors the program logged, to explain a failure.</summary>
+    Public Function ErrorLogText() As String
+        Dim strErrors As String = ""
+        Dim sqlReader = New SqliteCommand("SELECT MethodName, ErrorDescription FROM ErrorLog;", sqlDBConnection).ExecuteReader()
+        Do While sqlReader.Read()
+            strErrors &= sqlReader.GetString(0) & ": " & sqlReader.GetString(1) & vbLf
+        Loop
+        Return strErrors
+    End Function
+
     Public Function QueryScalar(ByVal strSQL As String) As Object
         Return New SqliteCommand(strSQL, sqlDBConnection).ExecuteScalar()
     End Function

@@ -1,0 +1,54 @@
+Public Class InventoryTests
+
+    ''' <summary>
+    ''' The text stored for one attribute of one inventoried object, found by its name.
+    ''' </summary>
+    Private Function StoredValue(ByVal strObjectName As String, ByVal strAttribute As String) As Object
+        Return QueryScalar("SELECT AV.Value FROM ADObject O INNER JOIN ADObjectAttribute A ON (O.IDAdObject = A.IDAdObject) " &
+                           "INNER JOIN AttributeName AN ON (A.IDName = AN.IDName) INNER JOIN AttributeValue AV ON (A.IDValue = AV.IDValue) " &
+                           "WHERE UPPER(O.Name) = UPPER('CN=" & strObjectName & "') AND UPPER(AN.Name) = UPPER('" & strAttribute & "');")
+    End Function
+
+    <Fact>
+    Public Sub InventoryOfTheDomainStoresItsObjectsAndAttributes()
+        StartWithInventory()
+
+        Assert.Equal(1L, QueryScalar("SELECT COUNT(*) FROM Inventory;"))
+        Assert.Equal("corp.example.test", QueryScalar("SELECT ForestName FROM Forest;"))
+        Assert.Equal("corp.example.test", QueryScalar("SELECT DomainName FROM Domain;"))
+        Assert.Equal("dc1.corp.example.test", QueryScalar("SELECT LOWER(Name) FROM DomainController;"))
+        Assert.Equal(1L, QueryScalar("SELECT COUNT(*) FROM ADObject WHERE UPPER(Name) = 'ROOTDSE';"))
+        For Each strUser As String In {"Alice Smith", "Carol White", "Grace Hall", "Dave Brown"}
+            Assert.Equal(1L, QueryScalar("SELECT COUNT(*) FROM ADObject WHERE Name = 'CN=" & strUser & "';"))
+        Next
+        Assert.Equal(1L, QueryScalar("SELECT COUNT(*) FROM ADObject WHERE Name = 'OU=Sales';"))
+        Assert.Equal(1L, QueryScalar("SELECT COUNT(*) FROM ADObject WHERE Name = 'CN=SRV-SQL01';"))
+
+        ' A disabled user, a locked-out one, and the object's GUID as its key.
+        Assert.Equal("1", StoredValue("Carol White", "UAC_02_ACCOUNTDISABLE"))
+        Assert.Equal("0", StoredValue("Alice Smith", "UAC_02_ACCOUNTDISABLE"))
+        Assert.Equal("True", StoredValue("Grace Hall", "AccountLocked"))
+        Assert.NotEqual("True", StoredValue("Alice Smith", "AccountLocked"))
+        Dim strGuid As String = QueryScalar("SELECT ObjectGUID FROM ADObject WHERE Name = 'CN=Alice Smith';")
+        Assert.Matches("^[0-9A-F]{8}-[0-9A-F]{4}-[0-9A-F]{4}-[0-9A-F]{4}-[0-9A-F]{12}$", strGuid)
+    End Sub
+
+    <Fact>
+    Public Sub UnlicensedInventoryKeepsTheTrialLimitPerKind()
+        StartWithInventory()
+        ' The domain holds more groups than the limit; users stay below it.
+        Assert.Equal(CLng(intMaxTrialObjects), QueryScalar("SELECT COUNT(*) FROM ADObject O INNER JOIN SchemaClass SC ON (O.IDSchemaClass = SC.IDSchemaClass) WHERE SC.SchemaClassName = 'group';"))
+        Assert.True(CLng(QueryScalar("SELECT COUNT(*) FROM ADObject O INNER JOIN SchemaClass SC ON (O.IDSchemaClass = SC.IDSchemaClass) WHERE SC.SchemaClassName = 'user';")) < intMaxTrialObjects)
+    End Sub
+
+    <Fact>
+    Public Sub WrongPasswordStoresNothing()
+        StartWithNewDatabase()
+        SetDCLogon("wrong password")
+
+        Assert.False(ExecuteInventory(True))
+        Assert.Equal(0L, QueryScalar("SELECT COUNT(*) FROM Inventory;"))
+        Assert.Equal(0L, QueryScalar("SELECT COUNT(*) FROM ADObject;"))
+    End Sub
+
+End Class
