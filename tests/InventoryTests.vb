@@ -45,6 +45,8 @@ Public Class InventoryTests
     Public Sub WrongPasswordStoresNothing()
         StartWithNewDatabase()
         SetDCLogon("wrong password")
+        ' An account the domain does not hold: no real account's failed-logon data changes.
+        strUserLDAPToInventory = "no.such.user"
 
         Assert.False(ExecuteInventory(True))
         Assert.Equal(0L, QueryScalar("SELECT COUNT(*) FROM Inventory;"))
