@@ -287,6 +287,7 @@ Partial Class FrmMain
         Me.RbLoggedOnForest.Size = New System.Drawing.Size(260, 22)
         Me.RbLoggedOnForest.Text = "Forest of the logged-on user"
         Me.RbLoggedOnForest.Name = "RbLoggedOnForest"
+        Me.RbLoggedOnForest.TabIndex = 0
         '
         'RbOtherForest
         '
@@ -294,6 +295,7 @@ Partial Class FrmMain
         Me.RbOtherForest.Size = New System.Drawing.Size(260, 22)
         Me.RbOtherForest.Text = "Log on to a forest"
         Me.RbOtherForest.Name = "RbOtherForest"
+        Me.RbOtherForest.TabIndex = 1
         '
         'LblDomain
         '
@@ -307,6 +309,7 @@ Partial Class FrmMain
         Me.TxtDomain.Location = New System.Drawing.Point(360, 20)
         Me.TxtDomain.Size = New System.Drawing.Size(220, 22)
         Me.TxtDomain.Name = "TxtDomain"
+        Me.TxtDomain.TabIndex = 2
         '
         'LblUser
         '
@@ -320,6 +323,7 @@ Partial Class FrmMain
         Me.TxtUser.Location = New System.Drawing.Point(360, 48)
         Me.TxtUser.Size = New System.Drawing.Size(220, 22)
         Me.TxtUser.Name = "TxtUser"
+        Me.TxtUser.TabIndex = 3
         '
         'LblPassword
         '
@@ -334,6 +338,7 @@ Partial Class FrmMain
         Me.TxtPassword.Size = New System.Drawing.Size(220, 22)
         Me.TxtPassword.UseSystemPasswordChar = True
         Me.TxtPassword.Name = "TxtPassword"
+        Me.TxtPassword.TabIndex = 4
         '
         'BtnStartInventory
         '
@@ -342,6 +347,7 @@ Partial Class FrmMain
         Me.BtnStartInventory.Text = "Start Inventory"
         Me.BtnStartInventory.UseVisualStyleBackColor = True
         Me.BtnStartInventory.Name = "BtnStartInventory"
+        Me.BtnStartInventory.TabIndex = 5
         '
         'BtnCancelInventory
         '
@@ -351,6 +357,7 @@ Partial Class FrmMain
         Me.BtnCancelInventory.Text = "Cancel"
         Me.BtnCancelInventory.UseVisualStyleBackColor = True
         Me.BtnCancelInventory.Name = "BtnCancelInventory"
+        Me.BtnCancelInventory.TabIndex = 6
         '
         'LblExecutionStatus
         '

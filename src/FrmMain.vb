@@ -98,4 +98,144 @@ Public Class FrmMain
         End Using
     End Sub
 
+#Region "Inventory"
+    Private boolInventoryLogOnToAForest As Boolean
+    Private boolInventoryDone As Boolean
+
+    Private Sub BtnStartInventory_Click(sender As Object, e As EventArgs) Handles BtnStartInventory.Click
+        boolInventoryLogOnToAForest = RbOtherForest.Checked
+        If boolInventoryLogOnToAForest Then
+            If TxtDomain.Text.Trim.Length = 0 Or TxtUser.Text.Trim.Length = 0 Or TxtPassword.Text.Length = 0 Then
+                MessageBox.Show(Me, "Enter the domain, the user and the password of the forest to inventory.", "Inventory", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Exit Sub
+            End If
+            strDomainToInventory = TxtDomain.Text.Trim
+            strUserLDAPToInventory = TxtUser.Text.Trim
+            strPasswdUserLDAPToInventory = TxtPassword.Text
+        Else
+            strDomainToInventory = Nothing
+            strUserLDAPToInventory = Nothing
+            strPasswdUserLDAPToInventory = Nothing
+        End If
+
+        SetButtonsEnabled(False)
+        BtnCancelInventory.Enabled = True
+        TvADObjects.Nodes.Clear()
+        boolInventoryExecutionCanceled = False
+        boolMainThreadInExecution = True
+        thrMainThread = New Threading.Thread(AddressOf RunInventory) With {.IsBackground = True}
+        thrMainThread.Start()
+        TmrInventoryStatus.Start()
+    End Sub
+
+    ''' <summary>
+    ''' The worker thread: it touches no control; the timer reads what it leaves.
+    ''' </summary>
+    Private Sub RunInventory()
+        Try
+            boolInventoryDone = ExecuteInventory(boolInventoryLogOnToAForest)
+        Catch ex As Exception
+            boolInventoryDone = False
+            InsertRecords.InsertErrorLog(System.Reflection.MethodBase.GetCurrentMethod().Name, PublicVariables.strProcedure, ex)
+        End Try
+        boolMainThreadInExecution = False
+    End Sub
+
+    Private Sub BtnCancelInventory_Click(sender As Object, e As EventArgs) Handles BtnCancelInventory.Click
+        boolInventoryExecutionCanceled = True
+        BtnCancelInventory.Enabled = False
+    End Sub
+
+    Private Sub TmrInventoryStatus_Tick(sender As Object, e As EventArgs) Handles TmrInventoryStatus.Tick
+        If clPresentInventoryStats IsNot Nothing Then
+            LblExecutionStatus.Text = strExecutionStatus & "  (Domains: " & clPresentInventoryStats.PresentNumberOfForestDomains &
+                " - DCs: " & clPresentInventoryStats.PresentNumberOfDomainDCs & "/" & clPresentInventoryStats.TotalNumberOfDomainDCs &
+                " - Objects: " & clPresentInventoryStats.PresentNumberOfDCObjects & "/" & clPresentInventoryStats.TotalNumberOfDCObjects & ")"
+        Else
+            LblExecutionStatus.Text = strExecutionStatus
+        End If
+        If boolMainThreadInExecution Then Exit Sub
+
+        TmrInventoryStatus.Stop()
+        BtnCancelInventory.Enabled = False
+        If boolInventoryDone Then
+            ActivateBDAnalize()
+            ShowInventoryList()
+            SelectLastInventory()
+            SetSelectedInventory()
+            ShowInventoryTree()
+        ElseIf Not boolInventoryExecutionCanceled Then
+            MessageBox.Show(Me, strExecutionStatus, "Inventory", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End If
+        EnableAllButtons()
+    End Sub
+
+    ''' <summary>
+    ''' Shows the inventoried objects (name, GUID, class, parent GUID) under the forest, each under
+    ''' its parent where the parent was read too.
+    ''' </summary>
+    Private Sub ShowInventoryTree()
+        Dim dicNodes As New Dictionary(Of String, TreeNode)
+        TvADObjects.BeginUpdate()
+        TvADObjects.Nodes.Clear()
+        TvADObjects.ImageList = GetTvImageList()
+        tvItemRaiz = TvADObjects.Nodes.Add(strForestName, strForestName, 0, 0)
+        For lngLastObjinTV = 0 To lstTVObjects.Count - 1
+            Dim lstNode As List(Of String) = lstTVObjects(CInt(lngLastObjinTV))
+            Dim intImage As Integer = GetTvImageIndex(lstNode(2))
+            dicNodes(lstNode(1)) = New TreeNode(lstNode(0), intImage, intImage) With {.Name = lstNode(1), .ToolTipText = lstNode(2)}
+        Next
+        For Each lstNode As List(Of String) In lstTVObjects
+            Dim tnParent As TreeNode = Nothing
+            If Not dicNodes.TryGetValue(lstNode(3), tnParent) Then tnParent = tvItemRaiz
+            tnParent.Nodes.Add(dicNodes(lstNode(1)))
+        Next
+        tvItemRaiz.Expand()
+        TvADObjects.EndUpdate()
+    End Sub
+
+    ''' <summary>
+    ''' The icon GetTvImageList holds for a class: domain, computer, group, container, user, device,
+    ''' other.
+    ''' </summary>
+    Private Function GetTvImageIndex(ByVal strSchemaClassName As String) As Integer
+        Select Case strSchemaClassName
+            Case "domainDNS", "builtinDomain"
+                Return 0
+            Case "computer"
+                Return 1
+            Case "group"
+                Return 2
+            Case "organizationalUnit", "container"
+                Return 3
+            Case "user"
+                Return 4
+            Case "msExchActiveSyncDevice"
+                Return 5
+            Case Else
+                Return 6
+        End Select
+    End Function
+#End Region
+
+#Region "Report"
+    Private Sub BtnCreateReport_Click(sender As Object, e As EventArgs) Handles BtnCreateReport.Click
+        SetSelectedInventory()
+        ' InformationExport counts seven sheets, the save and the outline pass.
+        intTotalNumberOfReports = 9
+        intNumberOfReportsGenerated = 0
+        LblReportsProgress.Text = "Creating the report..."
+        PnlReportsProgress.Visible = True
+        TmrReportsProgress.Start()
+        SetButtonsEnabled(False)
+        InformationExport()
+        HideReportsProgressPanel()
+        EnableAllButtons()
+    End Sub
+
+    Private Sub TmrReportsProgress_Tick(sender As Object, e As EventArgs) Handles TmrReportsProgress.Tick
+        LblReportsProgress.Text = "Creating the report: " & intNumberOfReportsGenerated & " of " & intTotalNumberOfReports & " steps done"
+    End Sub
+#End Region
+
 End Class
