@@ -31,6 +31,11 @@ Public Class InventoryTests
         Assert.NotEqual("True", StoredValue("Alice Smith", "AccountLocked"))
         Dim strGuid As String = QueryScalar("SELECT ObjectGUID FROM ADObject WHERE Name = 'CN=Alice Smith';")
         Assert.Matches("^[0-9A-F]{8}-[0-9A-F]{4}-[0-9A-F]{4}-[0-9A-F]{4}-[0-9A-F]{12}$", strGuid)
+        For Each strAttribute In {"objectGUID", "objectSid", "whenCreated", "pwdLastSet", "userAccountControl", "ForestMode", "ForestModeLevel"}
+            Console.WriteLine(strAttribute & " = " & StoredValue("Alice Smith", strAttribute))
+        Next
+        Console.WriteLine(QueryScalar("SELECT ForestMode || ' ' || ForestModeLevel || ' ' || GlobalCatalogs FROM Forest;"))
+        Console.WriteLine(QueryScalar("SELECT DomainMode || ' ' || DomainModeLevel || ' ' || PdcRoleOwner FROM Domain;"))
     End Sub
 
     <Fact>

@@ -40,24 +40,44 @@ Public Module TestSupport
     ''' confirmation, later with the password. Returns the captions of the message boxes it answered.
     ''' </summary>
     Public Function LogIn(ByVal strPassword As String, Optional ByVal strConfirmation As String = Nothing) As List(Of String)
+        Return UseLoginWindow(Sub(frmLogin)
+                                  If frmLogin.CmdBtnSavePassword.Visible Then
+                                      frmLogin.TxtbNewPassword.Text = strPassword
+                                      frmLogin.TxtbConfirmPassword.Text = strConfirmation
+                                      frmLogin.CmdBtnSavePassword.PerformClick()
+                                  Else
+                                      frmLogin.TxtbPassword.Text = strPassword
+                                      frmLogin.CmdBtnEnter.PerformClick()
+                                  End If
+                              End Sub)
+    End Function
+
+    ''' <summary>
+    ''' Opens the login window, does what the user does in it, and answers its message boxes.
+    ''' </summary>
+    Public Function UseLoginWindow(ByVal actUser As Action(Of FrmUserAuthentication)) As List(Of String)
         Dim lstCaptions As New List(Of String)
         Using tmrAnswer As New Timer With {.Interval = 100}
             AddHandler tmrAnswer.Tick, Sub() AnswerMessageBoxes(lstCaptions)
             tmrAnswer.Start()
             Using frmLogin As New FrmUserAuthentication
                 frmLogin.Show()
-                If frmLogin.CmdBtnSavePassword.Visible Then
-                    frmLogin.TxtbNewPassword.Text = strPassword
-                    frmLogin.TxtbConfirmPassword.Text = strConfirmation
-                    frmLogin.CmdBtnSavePassword.PerformClick()
-                Else
-                    frmLogin.TxtbPassword.Text = strPassword
-                    frmLogin.CmdBtnEnter.PerformClick()
-                End If
+                actUser(frmLogin)
                 Application.DoEvents()
             End Using
         End Using
         Return lstCaptions
+    End Function
+
+    Public Sub SetDCLogon(ByVal strPassword As String)
+        strDomainToInventory = Environment.GetEnvironmentVariable("AD_DC_DOMAIN")
+        strUserLDAPToInventory = Environment.GetEnvironmentVariable("AD_DC_USER")
+        strPasswdUserLDAPToInventory = strPassword
+    End Sub
+
+    ''' <summary>The program's main window, the default instance its modules use.</summary>
+    Public Function MainWindow() As FrmMain
+        Return ADSecurityAssessmentAndAudit.My.MyProject.Forms.FrmMain
     End Function
 
     ''' <summary>Closes the open message boxes, keeping their captions.</summary>
@@ -68,12 +88,6 @@ Public Module TestSupport
                 frmOpen.Close()
             End If
         Next
-    End Sub
-
-    Public Sub SetDCLogon(ByVal strPassword As String)
-        strDomainToInventory = Environment.GetEnvironmentVariable("AD_DC_DOMAIN")
-        strUserLDAPToInventory = Environment.GetEnvironmentVariable("AD_DC_USER")
-        strPasswdUserLDAPToInventory = strPassword
     End Sub
 
     ''' <summary>The errors the program logged, to explain a failure.</summary>
