@@ -31,11 +31,13 @@ Public Class InventoryTests
         Assert.NotEqual("True", StoredValue("Alice Smith", "AccountLocked"))
         Dim strGuid As String = QueryScalar("SELECT ObjectGUID FROM ADObject WHERE Name = 'CN=Alice Smith';")
         Assert.Matches("^[0-9A-F]{8}-[0-9A-F]{4}-[0-9A-F]{4}-[0-9A-F]{4}-[0-9A-F]{12}$", strGuid)
-        For Each strAttribute In {"objectGUID", "objectSid", "whenCreated", "pwdLastSet", "userAccountControl", "ForestMode", "ForestModeLevel"}
-            Console.WriteLine(strAttribute & " = " & StoredValue("Alice Smith", strAttribute))
-        Next
-        Console.WriteLine(QueryScalar("SELECT ForestMode || ' ' || ForestModeLevel || ' ' || GlobalCatalogs FROM Forest;"))
-        Console.WriteLine(QueryScalar("SELECT DomainMode || ' ' || DomainModeLevel || ' ' || PdcRoleOwner FROM Domain;"))
+        ' Values as GetValPropVIII stores them, and the forest as ADFunctions reads it.
+        Assert.Equal(strGuid, StoredValue("Alice Smith", "objectGUID"))
+        Assert.Matches("^S-1-5-21-\d+-\d+-\d+-\d+$", StoredValue("Alice Smith", "objectSid"))
+        Assert.Matches("^\d{4}-\d\d-\d\d \d\d:\d\d:\d\dZ$", StoredValue("Alice Smith", "whenCreated"))
+        Assert.Matches("^\d{4}-\d\d-\d\d \d\d:\d\d:\d\dZ$", StoredValue("Alice Smith", "pwdLastSet"))
+        Assert.Equal("512", StoredValue("Alice Smith", "userAccountControl"))
+        Assert.Equal("Windows2008R2Forest 4 dc1.corp.example.test;", QueryScalar("SELECT ForestMode || ' ' || ForestModeLevel || ' ' || GlobalCatalogs FROM Forest;"))
     End Sub
 
     <Fact>
