@@ -257,10 +257,10 @@ Partial Public Class FrmUsersTestResults
                     .OBJECTCLASS = reader.GetString(69)
                 }
 
-                ' Only the exact text TRUE, after trimming, sets the flag. Any other text,
-                ' including an empty value, gives False.
+                ' Only TRUE, in any case (the inventory stores True or False), after trimming, sets
+                ' the flag. Any other text, including an empty value, gives False.
                 Dim strAccountLocked As String = reader.GetString(3).Trim
-                If strAccountLocked = "TRUE" Then
+                If strAccountLocked.ToUpper = "TRUE" Then
                     objItem.ACCOUNTLOCKED = True
                 Else
                     objItem.ACCOUNTLOCKED = False

@@ -547,7 +547,7 @@ Partial Public Class FrmUsersTestResults
                 ' Hiding ignores risk level and count; every "D" node is detached.
                 For Each tvNodeDetail In lstPCTVTestResultNodes
                     If tvNodeDetail.ObjectStatus = "D" Then
-                        TvTestResults.Nodes.Remove(tvNodeDetail.tvNode)
+                        tvNodeDetail.tvNode.Remove()
                         tvNodeDetail.IsVisible = False
                     End If
                 Next
@@ -583,7 +583,7 @@ Partial Public Class FrmUsersTestResults
             Else
                 For Each tvNodeDetail In lstPCTVTestResultNodes
                     If tvNodeDetail.TestResult = 0 And tvNodeDetail.ObjectStatus <> "A" Then
-                        TvTestResults.Nodes.Remove(tvNodeDetail.tvNode)
+                        tvNodeDetail.tvNode.Remove()
                         tvNodeDetail.IsVisible = False
                     End If
                 Next
@@ -618,7 +618,7 @@ Partial Public Class FrmUsersTestResults
                     ' zero-count and disabled toggles say. Showing re-adds only the nodes
                     ' GetShowStatus allows.
                     If tvNodeDetail.TestRiskLevel = "01" And tvNodeDetail.ObjectStatus <> "A" Then
-                        TvTestResults.Nodes.Remove(tvNodeDetail.tvNode)
+                        tvNodeDetail.tvNode.Remove()
                         tvNodeDetail.IsVisible = False
                     End If
                 Next

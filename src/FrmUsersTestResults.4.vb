@@ -34,7 +34,7 @@ Partial Public Class FrmUsersTestResults
                     ' Hiding does not check IsVisible, so it also runs on nodes that are already
                     ' hidden.
                     If objPCTVTestResultNodes.TestRiskLevel = "02" And objPCTVTestResultNodes.ObjectStatus <> "A" Then
-                        TvTestResults.Nodes.Remove(objPCTVTestResultNodes.tvNode)
+                        objPCTVTestResultNodes.tvNode.Remove()
                         objPCTVTestResultNodes.IsVisible = False
                     End If
                 Next
@@ -65,7 +65,7 @@ Partial Public Class FrmUsersTestResults
             Else
                 For Each objPCTVTestResultNodes As PCTVTestResultNodes In lstPCTVTestResultNodes
                     If objPCTVTestResultNodes.TestRiskLevel = "03" And objPCTVTestResultNodes.ObjectStatus <> "A" Then
-                        TvTestResults.Nodes.Remove(objPCTVTestResultNodes.tvNode)
+                        objPCTVTestResultNodes.tvNode.Remove()
                         objPCTVTestResultNodes.IsVisible = False
                     End If
                 Next
@@ -92,7 +92,7 @@ Partial Public Class FrmUsersTestResults
             Else
                 For Each objPCTVTestResultNodes As PCTVTestResultNodes In lstPCTVTestResultNodes
                     If objPCTVTestResultNodes.TestRiskLevel = "04" And objPCTVTestResultNodes.ObjectStatus <> "A" Then
-                        TvTestResults.Nodes.Remove(objPCTVTestResultNodes.tvNode)
+                        objPCTVTestResultNodes.tvNode.Remove()
                         objPCTVTestResultNodes.IsVisible = False
                     End If
                 Next
@@ -119,7 +119,7 @@ Partial Public Class FrmUsersTestResults
             Else
                 For Each objPCTVTestResultNodes As PCTVTestResultNodes In lstPCTVTestResultNodes
                     If objPCTVTestResultNodes.TestRiskLevel = "05" And objPCTVTestResultNodes.ObjectStatus <> "A" Then
-                        TvTestResults.Nodes.Remove(objPCTVTestResultNodes.tvNode)
+                        objPCTVTestResultNodes.tvNode.Remove()
                         objPCTVTestResultNodes.IsVisible = False
                     End If
                 Next
@@ -293,7 +293,7 @@ Partial Public Class FrmUsersTestResults
             End If
             If (intSamAccountTypeValueAttE_536870913 + intSamAccountTypeValueAttD_536870913) > 0 Then
                 InsertNodeInTreeViewTestResults(Obj_TN, strTestID + "09.01", "Non Security Alias Object", "E", intSamAccountTypeValueAttE_536870913)
-                InsertNodeInTreeViewTestResults(Obj_TN, strTestID + "01.01", "Non Security Alias Object", "D", intSamAccountTypeValueAttD_536870913)
+                InsertNodeInTreeViewTestResults(Obj_TN, strTestID + "10.01", "Non Security Alias Object", "D", intSamAccountTypeValueAttD_536870913)
             End If
             If (intSamAccountTypeValueAttE_805306368 + intSamAccountTypeValueAttD_805306368) > 0 Then
                 InsertNodeInTreeViewTestResults(Obj_TN, strTestID + "11.01", "User Object", "E", intSamAccountTypeValueAttE_805306368)

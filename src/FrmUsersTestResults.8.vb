@@ -67,7 +67,7 @@ Partial Public Class FrmUsersTestResults
                             PutInfoInLV(objClUserAttributes, intUsersCounter, "Last Attempt", "Number of Attempts")
                         End If
                     Next
-                Case "01.02.01.02.01" '*** Number of Disabled AD User Accounts with Account Lockout ...
+                Case "01.02.01.02.01", "01.02.01.02.02", "01.02.01.02.03", "01.02.01.02.04", "01.02.01.02.05" '*** Number of Disabled AD User Accounts with Account Lockout ...
                     PrepareResultsLV("Last Attempt", "Number of Attempts")
                     For Each objClUserAttributes As ClassUserAttributes In lstClUserAttributes
                         ' This is the disabled counterpart of the five locked IDs above, with the
@@ -1090,7 +1090,7 @@ Partial Public Class FrmUsersTestResults
                             PutInfoInLV(objClUserAttributes, intUsersCounter)
                         End If
                     Next
-                Case "01.21.02.01.02" '*** Number of Enabled AD User Accounts Remotely Allow Dial-In ...
+                Case "01.21.02.01.04" '*** Number of Enabled AD User Accounts Remotely Allow Dial-In ...
                     PrepareResultsLV()
                     For Each objClUserAttributes As ClassUserAttributes In lstClUserAttributes
                         ' MSNPALLOWDIALIN is tested for truth here. The NOT cases test = 0, which
@@ -1101,7 +1101,7 @@ Partial Public Class FrmUsersTestResults
                             PutInfoInLV(objClUserAttributes, intUsersCounter)
                         End If
                     Next
-                Case "01.21.02.02.02" '*** Number of Disabled AD User Accounts Remotely Allow Dial-In ...
+                Case "01.21.02.02.04" '*** Number of Disabled AD User Accounts Remotely Allow Dial-In ...
                     PrepareResultsLV()
                     For Each objClUserAttributes As ClassUserAttributes In lstClUserAttributes
                         If objClUserAttributes.MSNPALLOWDIALIN AndAlso
@@ -1998,6 +1998,15 @@ Partial Public Class FrmUsersTestResults
 
                     For Each objClUserAttributes As ClassUserAttributes In lstClUserAttributes
                         If objClUserAttributes.UAC_21_NOT_DELEGATED = 1 AndAlso objClUserAttributes.UAC_02_ACCOUNTDISABLE = 0 Then
+                            intUsersCounter += 1
+                            PutInfoInLV(objClUserAttributes, intUsersCounter)
+                        End If
+                    Next
+                Case "01.13.02.02.02" '*** Number of Disabled AD User Accounts Not Delegated ...
+                    PrepareResultsLV()
+
+                    For Each objClUserAttributes As ClassUserAttributes In lstClUserAttributes
+                        If objClUserAttributes.UAC_21_NOT_DELEGATED = 1 AndAlso objClUserAttributes.UAC_02_ACCOUNTDISABLE = 1 Then
                             intUsersCounter += 1
                             PutInfoInLV(objClUserAttributes, intUsersCounter)
                         End If

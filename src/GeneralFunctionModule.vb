@@ -253,21 +253,9 @@ Module GeneralFunctionModule
                     High = objInterop.InvokeMember("HighPart", Reflection.BindingFlags.[GetProperty], Nothing, objDateProperty, Nothing)
                     Value = objInterop.InvokeMember("LowPart", Reflection.BindingFlags.[GetProperty], Nothing, objDateProperty, Nothing)
 
-                    ' The name is compared with upper-cased literals, so callers must pass it
-                    ' already upper-cased, and the default "" always takes the plain branch. For
-                    ' these four names a negative LowPart raises High by one. That equals reading
-                    ' LowPart as unsigned: (H+1)*4294967296 + L is the same as H*4294967296 + (L +
-                    ' 4294967296).
-                    If (strPropertyName = "lockoutDuration".ToUpper) Or (strPropertyName = "lockOutObservationWindow".ToUpper) Or (strPropertyName = "msDS-LockoutDuration".ToUpper) Or (strPropertyName = "msDS-LockoutObservationWindow".ToUpper) Then
-                        If (Value < 0) Then
-                            High += 1
-                        End If
-                        ' High and Value are late-bound Objects and the literal is a Double, so
-                        ' the sum is worked out in Double and then stored as Long.
-                        longValue = (High * 4294967296.0) + Value
-                    Else
-                        longValue = (High * 4294967296.0) + Value
-                    End If
+                    ' LowPart is signed, so only its 32 bits are joined below High, for every
+                    ' value (as unsigned: a negative LowPart would otherwise take 2^32 off).
+                    longValue = (CLng(High) << 32) Or (CLng(Value) And &HFFFFFFFFL)
             End If
 
         Catch ex As Exception
