@@ -37,6 +37,8 @@ Module ComputersExecutiveSummary
             Dim intComputersNotInADNumber As Integer = 0
             Dim intComputersNotInSCCMNumber As Integer = 0
             Dim intNumberOfComputers = 0
+            lstclComputersBySPN.Clear()
+            lstclComputersByPrimaryGroup.Clear()
             lstClSPNApplication = SelectRecords.GetSPNApplication
             lstClOSVersion = SelectRecords.GetOSVersion
             lstADObjectInfo = New List(Of ClassADObjectInfo)
@@ -66,8 +68,6 @@ Module ComputersExecutiveSummary
                         lstClOSVersion.Item(intIndex).NumberOfComputersInDomain += 1
                     End If
                 End If
-                ' The SPN and primary group lists are module fields initialised once. This loop
-                ' adds to whatever entries they already hold.
                 For Each clServicePrincipalName In clComputerAttributes.lstServicePrincipalName
                     ' Service classes are stored in upper case, so "host" and "HOST" fall into one
                     ' entry. The SPN sheet and the application lookup rely on this.

@@ -53,9 +53,12 @@ Module ExchangeDevicesExecutiveSummary
                 ' The three known access states are seeded first, in this fixed order, so they
                 ' exist with empty lists even when no device has them. Any other state value found
                 ' below is appended after them and gets no description. This list is recreated on
-                ' each call. The other tally lists are module fields that this module never
-                ' clears, so a second call adds to the tallies of the first.
+                ' each call, and the other tally lists are emptied.
                 lstClDeviceByDeviceAccessState = New List(Of PublicVariables.ClassDeviceByDeviceAccessState)
+                lstClDeviceByUserName.Clear()
+                lstClDeviceByDeviceID.Clear()
+                lstClDeviceByDeviceType.Clear()
+                lstClDeviceByDeviceOS.Clear()
 
                 clDeviceByDeviceAccessState = New PublicVariables.ClassDeviceByDeviceAccessState
                 With clDeviceByDeviceAccessState

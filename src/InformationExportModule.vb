@@ -89,6 +89,12 @@ Module InformationExportModule
             End If
 
             '--STARTING THE PROCESS 
+            ' The Executive Summary cursor starts at D4 in every report, even when the Forest
+            ' sheet stops before setting it.
+            int_SE_InitialRow = 4
+            int_SE_CurrentRow = 4
+            int_SE_InitialColumn = 4
+            int_SE_CurrentColumn = 4
             '--Create Executive Summary Worksheet
             CreateExcutiveSummary(xlsxSDFile, ClassSchemasList)
             ' The counter goes up once after each finished step, including the save and the

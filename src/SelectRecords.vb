@@ -1276,11 +1276,10 @@ Module SelectRecords
                     Dim strTMP2 As String = .OperatingSystemVersion
                     If strTMP2.Length > 0 Then
                         ' Keeps the text between the first '(' and the next ')', so "10.0 (12345)"
-                        ' gives "12345". With no '(' the whole string is kept. If no ')' follows,
-                        ' Substring throws and the Catch below ends the read, returning only the
-                        ' computers built so far.
+                        ' gives "12345". With no '(' the whole string is kept, and with no ')'
+                        ' after it the rest is kept.
                         strTMP2 = strTMP2.Substring(strTMP2.IndexOf("(") + 1)
-                        strTMP2 = strTMP2.Substring(0, strTMP2.IndexOf(")"))
+                        If strTMP2.Contains(")") Then strTMP2 = strTMP2.Substring(0, strTMP2.IndexOf(")"))
 
                         ' The key joins the upper-cased OS type and the build number, e.g.
                         ' "SERVER" & "12345" = "SERVER12345". Build numbers are compared as exact

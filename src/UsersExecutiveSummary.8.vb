@@ -481,8 +481,8 @@ Module UsersExecutiveSummary
 
             Dim TestRiskLevel As ClassRiskLevelAndDescription
 
-            ' Restricted
-            TestRiskLevel = GetTestRiskLevel("USER", "Restricted", "")
+            ' Not Defined
+            TestRiskLevel = GetTestRiskLevel("USER", "NotDefined", "")
             ' The Description string is the lookup key used by Find below. It must stay identical
             ' to the strParameter values in the loop.
             ClUserAccountLogOnHours = New ClassUserAccountLogOnHours With {
@@ -517,8 +517,8 @@ Module UsersExecutiveSummary
             }
             lstClUserAccountLogOnHours.Add(ClUserAccountLogOnHours)
 
-            ' Not Defined
-            TestRiskLevel = GetTestRiskLevel("USER", "NotDefined", "")
+            ' Restricted
+            TestRiskLevel = GetTestRiskLevel("USER", "Restricted", "")
             ClUserAccountLogOnHours = New ClassUserAccountLogOnHours With {
                 .UserAccountLogOnHours_Description = "LogOn Hours - Restricted",
                 .UserAccountLogOnHours_Enabled = 0,

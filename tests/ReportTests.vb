@@ -1,0 +1,119 @@
+Imports System.IO
+Imports System.Reflection
+Imports DocumentFormat.OpenXml.Packaging
+Imports DocumentFormat.OpenXml.Spreadsheet
+
+Public Class ReportTests
+
+    ''' <summary>
+    ''' Makes the report as FrmMain's report button does, from the inventory selected in the main
+    ''' window's combos, and checks that it logged no error; returns the file it wrote, or Nothing.
+    ''' </summary>
+    Private Function RunReport() As String
+        ShowInventoryList()
+        SelectLastInventory()
+        strSelectedInventoryDomain = MainWindow().CbInventoryForests.SelectedItem.ToString.Trim
+        strSelectedInventoryDate = MainWindow().CBInventoryDatesByForest.SelectedItem.ToString.Trim
+        lngIDInventory = GetSelectedInventoryID(strSelectedInventoryDomain, strSelectedInventoryDate)
+        intTotalNumberOfReports = 9
+        intNumberOfReportsGenerated = 0
+        Dim lstBefore As String() = Directory.GetFiles(strReportPath)
+        Dim lngErrorsBefore As Long = ErrorsOtherThanOpeningTheFile()
+        InformationExport()
+        Assert.True(lngErrorsBefore = ErrorsOtherThanOpeningTheFile(), ErrorLogText())
+        Return Directory.GetFiles(strReportPath).Except(lstBefore).SingleOrDefault()
+    End Function
+
+    ''' <summary>Every cell's text of the report, keyed by sheet and cell, e.g. "Users!B5".</summary>
+    Private Function ReportCells(ByVal strFile As String) As Dictionary(Of String, String)
+        Dim dicCells As New Dictionary(Of String, String)
+        Using xlsxFile As SpreadsheetDocument = SpreadsheetDocument.Open(strFile, False)
+            Dim lstStrings = xlsxFile.WorkbookPart.SharedStringTablePart.SharedStringTable.Elements(Of SharedStringItem)().ToList()
+            For Each shtSheet As Sheet In xlsxFile.WorkbookPart.Workbook.Descendants(Of Sheet)()
+                Dim wksPart = CType(xlsxFile.WorkbookPart.GetPartById(shtSheet.Id), WorksheetPart)
+                For Each celCell As Cell In wksPart.Worksheet.Descendants(Of Cell)()
+                    Dim strValue As String = celCell.CellValue?.Text
+                    If celCell.DataType IsNot Nothing AndAlso celCell.DataType.Value = CellValues.SharedString Then strValue = lstStrings(CInt(strValue)).InnerText
+                    dicCells(shtSheet.Name.Value & "!" & celCell.CellReference.Value) = strValue
+                Next
+            Next
+        End Using
+        Return dicCells
+    End Function
+
+    Private Function SheetNames(ByVal strFile As String) As List(Of String)
+        Using xlsxFile As SpreadsheetDocument = SpreadsheetDocument.Open(strFile, False)
+            Return xlsxFile.WorkbookPart.Workbook.Descendants(Of Sheet)().Select(Function(s) s.Name.Value).ToList()
+        End Using
+    End Function
+
+    Private Function ErrorsOtherThanOpeningTheFile() As Long
+        ' InformationExport ends by opening the file in its viewer, which this machine has not.
+        Return QueryScalar("SELECT COUNT(*) FROM ErrorLog WHERE StackTrace NOT LIKE '%Process.Start%';")
+    End Function
+
+    <Fact>
+    Public Sub ReportOfTheInventoryHoldsItsSheetsAndCounts()
+        StartWithInventory()
+
+        Dim strFile As String = RunReport()
+
+        Assert.True(strFile IsNot Nothing, ErrorLogText())
+        Assert.Matches("^Report\.-\.\d{8}\.-\.\d{6}\.xlsx$", Path.GetFileName(strFile))
+        Dim lstSheets As List(Of String) = SheetNames(strFile)
+        Assert.Equal({"Executive Summary", "Forest", "Users", "Groups", "Computers", "Organizational Units", "Exchange Devices"}, lstSheets.Take(7))
+        For Each strDetail As String In {"U(1)", "G(1)", "C(1)", "O(1)", "E(1)"}
+            Assert.Contains(strDetail, lstSheets)
+        Next
+
+        Dim dicCells As Dictionary(Of String, String) = ReportCells(strFile)
+        Assert.Equal("Users", dicCells("Executive Summary!A5"))
+        Assert.Equal(QueryScalar("SELECT COUNT(*) FROM ADObject O INNER JOIN SchemaClass SC ON (O.IDSchemaClass = SC.IDSchemaClass) WHERE SC.SchemaClassName = 'user';").ToString, dicCells("Executive Summary!B5"))
+        ' The disabled user's row in the list of all user accounts.
+        Dim strRow As String = dicCells.First(Function(c) c.Key.StartsWith("U(1)!D") AndAlso c.Value = "Carol White").Key.Substring(6)
+        Assert.Equal("[D]", dicCells("U(1)!B" & strRow))
+        ' Each logon-hours finding takes its own risk level.
+        For Each strTest As String In {"NotDefined", "Restricted"}
+            Dim strTitle As String = If(strTest = "NotDefined", "LogOn Hours - Not Defined", "LogOn Hours - Restricted")
+            Dim strTitleCell As String = dicCells.First(Function(c) c.Key.StartsWith("Users!A") AndAlso c.Value = strTitle).Key
+            Assert.Equal(QueryScalar("SELECT TestRiskLevel_Enabled FROM ClassAttributeRiskLevel WHERE TestName = '" & strTest & "';").ToString, dicCells(strTitleCell.Replace("!A", "!B")))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub TwoReportsInOneSessionHoldTheSameCells()
+        StartWithInventory()
+
+        Dim strFirst As String = RunReport()
+        ' The file name counts seconds.
+        Threading.Thread.Sleep(1100)
+        Dim strSecond As String = RunReport()
+
+        Assert.True(strFirst IsNot Nothing AndAlso strSecond IsNot Nothing, ErrorLogText())
+        Assert.Equal(ReportCells(strFirst), ReportCells(strSecond))
+    End Sub
+
+    <Fact>
+    Public Sub EmptyDatabaseWritesNoReport()
+        StartWithNewDatabase()
+        LogIn("Secret1!", "Secret1!")
+        lngIDInventory = GetIDInventory()
+        Dim lstMessages As New List(Of String)
+
+        Using tmrAnswer As New Timer With {.Interval = 100}
+            ' Mono's message box keeps its text in this field.
+            AddHandler tmrAnswer.Tick, Sub()
+                                           For Each frmOpen As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType().Name.Contains("MessageBox")).ToList()
+                                               lstMessages.Add(frmOpen.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frmOpen))
+                                               frmOpen.Close()
+                                           Next
+                                       End Sub
+            tmrAnswer.Start()
+            InformationExport()
+        End Using
+
+        Assert.Equal({"Can't create the report." & vbCr & vbCr & "The Active Directory inventory is empty!"}, lstMessages)
+        Assert.Empty(Directory.GetFiles(strReportPath))
+    End Sub
+
+End Class
