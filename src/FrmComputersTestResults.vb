@@ -575,10 +575,10 @@ Public Class FrmComputersTestResults
             '**************************************************************************************
             If strBtnShowHideTVNodesLevel1RiskStatus = "Show" Then
                 strBtnShowHideTVNodesLevel1RiskStatus = "Hide"
-                BtnShowHideTVNodesLevel1Risk.ForeColor = Color.FromArgb(128, 128, 128)
+                BtnShowHideTVNodesLevel1Risk.IconColor = Color.FromArgb(128, 128, 128)
             Else
                 strBtnShowHideTVNodesLevel1RiskStatus = "Show"
-                BtnShowHideTVNodesLevel1Risk.ForeColor = Color.FromArgb(0, 255, 0)
+                BtnShowHideTVNodesLevel1Risk.IconColor = Color.FromArgb(0, 255, 0)
             End If
             ShowHideTVNodesLevel1RiskResults()
             '*************************************************************************************
@@ -591,10 +591,10 @@ Public Class FrmComputersTestResults
             '**************************************************************************************
             If strBtnShowHideTVNodesLevel2RiskStatus = "Show" Then
                 strBtnShowHideTVNodesLevel2RiskStatus = "Hide"
-                BtnShowHideTVNodesLevel2Risk.ForeColor = Color.FromArgb(128, 128, 128)
+                BtnShowHideTVNodesLevel2Risk.IconColor = Color.FromArgb(128, 128, 128)
             Else
                 strBtnShowHideTVNodesLevel2RiskStatus = "Show"
-                BtnShowHideTVNodesLevel2Risk.ForeColor = Color.FromArgb(175, 213, 16)
+                BtnShowHideTVNodesLevel2Risk.IconColor = Color.FromArgb(175, 213, 16)
             End If
             ShowHideTVNodesLevel2RiskResults()
             '*************************************************************************************
@@ -607,10 +607,10 @@ Public Class FrmComputersTestResults
             '**************************************************************************************
             If strBtnShowHideTVNodesLevel3RiskStatus = "Show" Then
                 strBtnShowHideTVNodesLevel3RiskStatus = "Hide"
-                BtnShowHideTVNodesLevel3Risk.ForeColor = Color.FromArgb(128, 128, 128)
+                BtnShowHideTVNodesLevel3Risk.IconColor = Color.FromArgb(128, 128, 128)
             Else
                 strBtnShowHideTVNodesLevel3RiskStatus = "Show"
-                BtnShowHideTVNodesLevel3Risk.ForeColor = Color.FromArgb(255, 235, 44)
+                BtnShowHideTVNodesLevel3Risk.IconColor = Color.FromArgb(255, 235, 44)
             End If
             ShowHideTVNodesLevel3RiskResults()
             '*************************************************************************************
@@ -623,10 +623,10 @@ Public Class FrmComputersTestResults
             '**************************************************************************************
             If strBtnShowHideTVNodesLevel4RiskStatus = "Show" Then
                 strBtnShowHideTVNodesLevel4RiskStatus = "Hide"
-                BtnShowHideTVNodesLevel4Risk.ForeColor = Color.FromArgb(128, 128, 128)
+                BtnShowHideTVNodesLevel4Risk.IconColor = Color.FromArgb(128, 128, 128)
             Else
                 strBtnShowHideTVNodesLevel4RiskStatus = "Show"
-                BtnShowHideTVNodesLevel4Risk.ForeColor = Color.FromArgb(252, 115, 0)
+                BtnShowHideTVNodesLevel4Risk.IconColor = Color.FromArgb(252, 115, 0)
             End If
             ShowHideTVNodesLevel4RiskResults()
             '*************************************************************************************
@@ -639,10 +639,10 @@ Public Class FrmComputersTestResults
             '**************************************************************************************
             If strBtnShowHideTVNodesLevel5RiskStatus = "Show" Then
                 strBtnShowHideTVNodesLevel5RiskStatus = "Hide"
-                BtnShowHideTVNodesLevel5Risk.ForeColor = Color.FromArgb(128, 128, 128)
+                BtnShowHideTVNodesLevel5Risk.IconColor = Color.FromArgb(128, 128, 128)
             Else
                 strBtnShowHideTVNodesLevel5RiskStatus = "Show"
-                BtnShowHideTVNodesLevel5Risk.ForeColor = Color.FromArgb(255, 0, 0)
+                BtnShowHideTVNodesLevel5Risk.IconColor = Color.FromArgb(255, 0, 0)
             End If
             ShowHideTVNodesLevel5RiskResults()
             '*************************************************************************************
@@ -762,10 +762,8 @@ Public Class FrmComputersTestResults
                 '*****************************************************************************
                 For Each clPCTVTestResultNodes In lstPCTVTestResultNodes
                     If clPCTVTestResultNodes.ObjectStatus = "D" Then
-                        ' Removing through the tree's root collection detaches the node from
-                        ' whichever parent holds it, so this also works for nodes several levels
-                        ' down.
-                        TvTestResults.Nodes.Remove(clPCTVTestResultNodes.tvNode)
+                        ' Remove detaches the node from whichever parent holds it, at any level.
+                        clPCTVTestResultNodes.tvNode.Remove()
                         clPCTVTestResultNodes.IsVisible = False
                     End If
                 Next
@@ -797,7 +795,7 @@ Public Class FrmComputersTestResults
                 '*****************************************************************************
                 For Each clPCTVTestResultNodes In lstPCTVTestResultNodes
                     If clPCTVTestResultNodes.TestResult = 0 Then
-                        TvTestResults.Nodes.Remove(clPCTVTestResultNodes.tvNode)
+                        clPCTVTestResultNodes.tvNode.Remove()
                         clPCTVTestResultNodes.IsVisible = False
                     End If
                 Next
@@ -827,7 +825,7 @@ Public Class FrmComputersTestResults
                 '*****************************************************************************
                 For Each clPCTVTestResultNodes In lstPCTVTestResultNodes
                     If clPCTVTestResultNodes.TestRiskLevel = "01" Then
-                        TvTestResults.Nodes.Remove(clPCTVTestResultNodes.tvNode)
+                        clPCTVTestResultNodes.tvNode.Remove()
                         clPCTVTestResultNodes.IsVisible = False
                     End If
                 Next
@@ -856,7 +854,7 @@ Public Class FrmComputersTestResults
                 '*****************************************************************************
                 For Each clPCTVTestResultNodes In lstPCTVTestResultNodes
                     If clPCTVTestResultNodes.TestRiskLevel = "02" Then
-                        TvTestResults.Nodes.Remove(clPCTVTestResultNodes.tvNode)
+                        clPCTVTestResultNodes.tvNode.Remove()
                         clPCTVTestResultNodes.IsVisible = False
                     End If
                 Next
@@ -885,7 +883,7 @@ Public Class FrmComputersTestResults
                 '*****************************************************************************
                 For Each clPCTVTestResultNodes In lstPCTVTestResultNodes
                     If clPCTVTestResultNodes.TestRiskLevel = "03" Then
-                        TvTestResults.Nodes.Remove(clPCTVTestResultNodes.tvNode)
+                        clPCTVTestResultNodes.tvNode.Remove()
                         clPCTVTestResultNodes.IsVisible = False
                     End If
                 Next
@@ -914,7 +912,7 @@ Public Class FrmComputersTestResults
                 '*****************************************************************************
                 For Each clPCTVTestResultNodes In lstPCTVTestResultNodes
                     If clPCTVTestResultNodes.TestRiskLevel = "04" Then
-                        TvTestResults.Nodes.Remove(clPCTVTestResultNodes.tvNode)
+                        clPCTVTestResultNodes.tvNode.Remove()
                         clPCTVTestResultNodes.IsVisible = False
                     End If
                 Next
@@ -943,7 +941,7 @@ Public Class FrmComputersTestResults
                 '*****************************************************************************
                 For Each clPCTVTestResultNodes In lstPCTVTestResultNodes
                     If clPCTVTestResultNodes.TestRiskLevel = "05" Then
-                        TvTestResults.Nodes.Remove(clPCTVTestResultNodes.tvNode)
+                        clPCTVTestResultNodes.tvNode.Remove()
                         clPCTVTestResultNodes.IsVisible = False
                     End If
                 Next
@@ -975,6 +973,8 @@ Public Class FrmComputersTestResults
                     clPCTVTestResultNodes.IsVisible = False
                 End If
             Next
+            ' Sorting lays every row out again: Mono's TreeView misplaces rows after removals.
+            TvTestResults.TreeViewNodeSorter = New SortNodesByName
         Catch ex As Exception
             InsertErrorLog(System.Reflection.MethodBase.GetCurrentMethod().Name, "Procedure", ex)
         End Try

@@ -332,7 +332,7 @@ Partial Class FrmExchangeDevicesTestResults
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
         Me.Margin = New System.Windows.Forms.Padding(4, 3, 4, 3)
         Me.Name = "FrmExchangeDevicesTestResults"
-        Me.Text = "Computer's Test Results"
+        Me.Text = "Exchange Devices Test Results"
         Me.PnlTestResults.ResumeLayout(False)
         Me.SplitContainerTestResults.Panel1.ResumeLayout(False)
         Me.SplitContainerTestResults.Panel2.ResumeLayout(False)

@@ -961,7 +961,7 @@ Public Class FrmExchangeDevicesTestResults
                 For Each PCTVTestResultNodes In lstPCTVTestResultNodes
                     ' Hiding removes every node of this kind, whatever the other filters say.
                     If PCTVTestResultNodes.ObjectStatus = "D" Then
-                        TvTestResults.Nodes.Remove(PCTVTestResultNodes.tvNode)
+                        PCTVTestResultNodes.tvNode.Remove()
                         PCTVTestResultNodes.IsVisible = False
                     End If
                 Next
@@ -1006,7 +1006,7 @@ Public Class FrmExchangeDevicesTestResults
 
                 For Each PCTVTestResultNodes In lstPCTVTestResultNodes
                     If PCTVTestResultNodes.TestResult = 0 Then
-                        TvTestResults.Nodes.Remove(PCTVTestResultNodes.tvNode)
+                        PCTVTestResultNodes.tvNode.Remove()
                         PCTVTestResultNodes.IsVisible = False
                     End If
                 Next
@@ -1048,7 +1048,7 @@ Public Class FrmExchangeDevicesTestResults
 
                 For Each PCTVTestResultNodes In lstPCTVTestResultNodes
                     If PCTVTestResultNodes.TestRiskLevel = "01" Then
-                        TvTestResults.Nodes.Remove(PCTVTestResultNodes.tvNode)
+                        PCTVTestResultNodes.tvNode.Remove()
                         PCTVTestResultNodes.IsVisible = False
                     End If
                 Next
@@ -1088,7 +1088,7 @@ Public Class FrmExchangeDevicesTestResults
 
                 For Each PCTVTestResultNodes In lstPCTVTestResultNodes
                     If PCTVTestResultNodes.TestRiskLevel = "02" Then
-                        TvTestResults.Nodes.Remove(PCTVTestResultNodes.tvNode)
+                        PCTVTestResultNodes.tvNode.Remove()
                         PCTVTestResultNodes.IsVisible = False
                     End If
                 Next
@@ -1128,7 +1128,7 @@ Public Class FrmExchangeDevicesTestResults
 
                 For Each PCTVTestResultNodes In lstPCTVTestResultNodes
                     If PCTVTestResultNodes.TestRiskLevel = "03" Then
-                        TvTestResults.Nodes.Remove(PCTVTestResultNodes.tvNode)
+                        PCTVTestResultNodes.tvNode.Remove()
                         PCTVTestResultNodes.IsVisible = False
                     End If
                 Next
@@ -1168,7 +1168,7 @@ Public Class FrmExchangeDevicesTestResults
 
                 For Each PCTVTestResultNodes In lstPCTVTestResultNodes
                     If PCTVTestResultNodes.TestRiskLevel = "04" Then
-                        TvTestResults.Nodes.Remove(PCTVTestResultNodes.tvNode)
+                        PCTVTestResultNodes.tvNode.Remove()
                         PCTVTestResultNodes.IsVisible = False
                     End If
                 Next
@@ -1208,7 +1208,7 @@ Public Class FrmExchangeDevicesTestResults
 
                 For Each PCTVTestResultNodes In lstPCTVTestResultNodes
                     If PCTVTestResultNodes.TestRiskLevel = "05" Then
-                        TvTestResults.Nodes.Remove(PCTVTestResultNodes.tvNode)
+                        PCTVTestResultNodes.tvNode.Remove()
                         PCTVTestResultNodes.IsVisible = False
                     End If
                 Next
@@ -1248,6 +1248,8 @@ Public Class FrmExchangeDevicesTestResults
                 End If
 
             Next
+            ' Sorting lays every row out again: Mono's TreeView misplaces rows after removals.
+            TvTestResults.TreeViewNodeSorter = New SortNodesByName
 
         Catch ex As Exception
             InsertErrorLog(System.Reflection.MethodBase.GetCurrentMethod().Name, "Procedure", ex)

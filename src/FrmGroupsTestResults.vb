@@ -1070,7 +1070,7 @@ Public Class FrmGroupsTestResults
                         If .ObjectStatus = "D" Then
 
                             'Hide Disabled Objects
-                            TvTestResults.Nodes.Remove(.tvNode)
+                            .tvNode.Remove()
                             .IsVisible = False
 
                         End If
@@ -1129,7 +1129,7 @@ Public Class FrmGroupsTestResults
                         If .TestResult = 0 Then
 
                             'Hide Test Result Zero
-                            TvTestResults.Nodes.Remove(.tvNode)
+                            .tvNode.Remove()
                             .IsVisible = False
 
                         End If
@@ -1182,7 +1182,7 @@ Public Class FrmGroupsTestResults
                     With clPCTVTestResultNodes
 
                         If .TestRiskLevel = "01" Then
-                            TvTestResults.Nodes.Remove(.tvNode)
+                            .tvNode.Remove()
                             .IsVisible = False
                         End If
 
@@ -1235,7 +1235,7 @@ Public Class FrmGroupsTestResults
                     With clPCTVTestResultNodes
 
                         If .TestRiskLevel = "02" Then
-                            TvTestResults.Nodes.Remove(.tvNode)
+                            .tvNode.Remove()
                             .IsVisible = False
                         End If
 
@@ -1287,7 +1287,7 @@ Public Class FrmGroupsTestResults
                     With clPCTVTestResultNodes
 
                         If .TestRiskLevel = "03" Then
-                            TvTestResults.Nodes.Remove(.tvNode)
+                            .tvNode.Remove()
                             .IsVisible = False
                         End If
 
@@ -1338,7 +1338,7 @@ Public Class FrmGroupsTestResults
                     With clPCTVTestResultNodes
 
                         If .TestRiskLevel = "04" Then
-                            TvTestResults.Nodes.Remove(.tvNode)
+                            .tvNode.Remove()
                             .IsVisible = False
                         End If
 
@@ -1389,7 +1389,7 @@ Public Class FrmGroupsTestResults
 
                         If .TestRiskLevel = "05" Then
 
-                            TvTestResults.Nodes.Remove(.tvNode)
+                            .tvNode.Remove()
                             .IsVisible = False
 
                         End If
@@ -1412,14 +1412,15 @@ Public Class FrmGroupsTestResults
     ''' <summary>
     ''' Acts only on grouping records (test number 0). A detached one that still holds descendants
     ''' is reattached; an attached one with none is detached. The counts include children of
-    ''' detached nodes, since a detached node keeps its own children.
+    ''' detached nodes, since a detached node keeps its own children. Records are visited last to
+    ''' first, so a nested grouping node is settled before the grouping node that holds it.
     ''' </summary>
     Public Sub ShowHideEmptyParentNodes()
 
         Try
 
             'Show Empty Parent Nodes
-            For Each clPCTVTestResultNodes As PublicVariables.PCTVTestResultNodes In lstPCTVTestResultNodes
+            For Each clPCTVTestResultNodes As PublicVariables.PCTVTestResultNodes In Enumerable.Reverse(lstPCTVTestResultNodes)
 
                 With clPCTVTestResultNodes
 
@@ -1445,6 +1446,8 @@ Public Class FrmGroupsTestResults
                 End With
 
             Next
+            ' Sorting lays every row out again: Mono's TreeView misplaces rows after removals.
+            TvTestResults.TreeViewNodeSorter = New SortNodesByName
 
         Catch ex As Exception
             InsertErrorLog(System.Reflection.MethodBase.GetCurrentMethod().Name, "Procedure",
@@ -2330,7 +2333,7 @@ Public Class FrmGroupsTestResults
 
                         With clGroupAttributes
 
-                            If .MemberOf.Count > 0 Then
+                            If .lstClassGroupMemberOf.Count > 0 Then
                                 intTotal += 1
                             End If
 

@@ -609,10 +609,9 @@ Public Class FrmOrganizationalUnitsTestResults
                 Dim clPCTVTestResultNodes As PCTVTestResultNodes
                 For Each clPCTVTestResultNodes In lstPCTVTestResultNodes
                     If clPCTVTestResultNodes.ObjectStatus = "D" Then
-                        ' TreeNodeCollection.Remove detaches the node from whichever parent holds
-                        ' it, so the root collection also removes nested nodes. The node and its
-                        ' parent stay recorded for later.
-                        TvTestResults.Nodes.Remove(clPCTVTestResultNodes.tvNode)
+                        ' Remove detaches the node from whichever parent holds it. The node and
+                        ' its parent stay recorded for later.
+                        clPCTVTestResultNodes.tvNode.Remove()
                         clPCTVTestResultNodes.IsVisible = False
                     End If
                 Next
@@ -646,7 +645,7 @@ Public Class FrmOrganizationalUnitsTestResults
                 Dim clPCTVTestResultNodes As PCTVTestResultNodes
                 For Each clPCTVTestResultNodes In lstPCTVTestResultNodes
                     If clPCTVTestResultNodes.TestResult = 0 Then
-                        TvTestResults.Nodes.Remove(clPCTVTestResultNodes.tvNode)
+                        clPCTVTestResultNodes.tvNode.Remove()
                         clPCTVTestResultNodes.IsVisible = False
                     End If
                 Next
@@ -680,7 +679,7 @@ Public Class FrmOrganizationalUnitsTestResults
                 Dim clPCTVTestResultNodes As PCTVTestResultNodes
                 For Each clPCTVTestResultNodes In lstPCTVTestResultNodes
                     If clPCTVTestResultNodes.TestRiskLevel = "01" Then
-                        TvTestResults.Nodes.Remove(clPCTVTestResultNodes.tvNode)
+                        clPCTVTestResultNodes.tvNode.Remove()
                         clPCTVTestResultNodes.IsVisible = False
                     End If
                 Next
@@ -710,7 +709,7 @@ Public Class FrmOrganizationalUnitsTestResults
                 Dim clPCTVTestResultNodes As PCTVTestResultNodes
                 For Each clPCTVTestResultNodes In lstPCTVTestResultNodes
                     If clPCTVTestResultNodes.TestRiskLevel = "02" Then
-                        TvTestResults.Nodes.Remove(clPCTVTestResultNodes.tvNode)
+                        clPCTVTestResultNodes.tvNode.Remove()
                         clPCTVTestResultNodes.IsVisible = False
                     End If
                 Next
@@ -740,7 +739,7 @@ Public Class FrmOrganizationalUnitsTestResults
                 Dim clPCTVTestResultNodes As PCTVTestResultNodes
                 For Each clPCTVTestResultNodes In lstPCTVTestResultNodes
                     If clPCTVTestResultNodes.TestRiskLevel = "03" Then
-                        TvTestResults.Nodes.Remove(clPCTVTestResultNodes.tvNode)
+                        clPCTVTestResultNodes.tvNode.Remove()
                         clPCTVTestResultNodes.IsVisible = False
                     End If
                 Next
@@ -770,7 +769,7 @@ Public Class FrmOrganizationalUnitsTestResults
                 Dim clPCTVTestResultNodes As PCTVTestResultNodes
                 For Each clPCTVTestResultNodes In lstPCTVTestResultNodes
                     If clPCTVTestResultNodes.TestRiskLevel = "04" Then
-                        TvTestResults.Nodes.Remove(clPCTVTestResultNodes.tvNode)
+                        clPCTVTestResultNodes.tvNode.Remove()
                         clPCTVTestResultNodes.IsVisible = False
                     End If
                 Next
@@ -800,7 +799,7 @@ Public Class FrmOrganizationalUnitsTestResults
                 Dim clPCTVTestResultNodes As PCTVTestResultNodes
                 For Each clPCTVTestResultNodes In lstPCTVTestResultNodes
                     If clPCTVTestResultNodes.TestRiskLevel = "05" Then
-                        TvTestResults.Nodes.Remove(clPCTVTestResultNodes.tvNode)
+                        clPCTVTestResultNodes.tvNode.Remove()
                         clPCTVTestResultNodes.IsVisible = False
                     End If
                 Next
@@ -833,6 +832,8 @@ Public Class FrmOrganizationalUnitsTestResults
                     clPCTVTestResultNodes.IsVisible = False
                 End If
             Next
+            ' Sorting lays every row out again: Mono's TreeView misplaces rows after removals.
+            TvTestResults.TreeViewNodeSorter = New SortNodesByName
         Catch ex As Exception
             InsertErrorLog(System.Reflection.MethodBase.GetCurrentMethod.Name, "Procedure", ex)
         End Try

@@ -451,7 +451,9 @@ Module GeneralFunctionModule
         Dim dbSizeReturn As Double
 
         Try
-            clSizeToMeasureText = TextRenderer.MeasureText(strTextToMeasure, New Font(strFontName, intFontSize))
+            ' Spaces are measured as digits (the same width in the monospaced grid font): Mono's
+            ' MeasureText leaves trailing spaces out, so a run of spaces measured almost nothing.
+            clSizeToMeasureText = TextRenderer.MeasureText(strTextToMeasure.Replace(" ", "0"), New Font(strFontName, intFontSize))
 
             dbSizeReturn = clSizeToMeasureText.Width
 
