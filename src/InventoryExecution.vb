@@ -89,11 +89,13 @@ Public Module InventoryExecution
             InventoryADObject(RootAD)
 
             Dim objSearcher As New DirectorySearcher(RootAD) With {.Filter = "(objectClass=*)", .SearchScope = SearchScope.Subtree}
-            Dim colResults As SearchResultCollection = objSearcher.FindAll()
-            clPresentInventoryStats.TotalNumberOfDCObjects = colResults.Count
+            ' Parents before their children, then by path: the same objects come first on every run.
+            Dim lstResults As List(Of SearchResult) = objSearcher.FindAll().Cast(Of SearchResult).
+                OrderBy(Function(r) r.Path.Split(","c).Length).ThenBy(Function(r) r.Path, StringComparer.OrdinalIgnoreCase).ToList()
+            clPresentInventoryStats.TotalNumberOfDCObjects = lstResults.Count
             clPresentInventoryStats.PresentNumberOfDCObjects = 0
             Dim strDomainGuid As String = GetADObjectGuid(RootAD)
-            For Each objResult As SearchResult In colResults
+            For Each objResult As SearchResult In lstResults
                 If boolInventoryExecutionCanceled Then Exit For
                 clPresentInventoryStats.PresentNumberOfDCObjects += 1
                 Dim objADObject As DirectoryEntry = objResult.GetDirectoryEntry()
