@@ -11,29 +11,16 @@ Public Class ScreensTests
     Private ReadOnly fnOpenEveryScreen As Func(Of Form)() = {Function() OpenScreen(Of FrmGroupsTestResults)(), Function() OpenScreen(Of FrmComputersTestResults)(),
                                                              Function() OpenScreen(Of FrmOrganizationalUnitsTestResults)(), Function() OpenScreen(Of FrmExchangeDevicesTestResults)()}
 
-    ''' <summary>
-    ''' Fills the main window's inventory combos as its Load does, resets the filter globals as its
-    ''' buttons do, and shows the screen. lngIDInventory is cleared so the screen must read it.
-    ''' </summary>
-    Private Function OpenScreen(Of T As {Form, New})() As T
+    ''' <summary>Opens the screen with its main window button; notes the error log as it was.</summary>
+    Private Function OpenScreen(Of T As Form)() As T
         StartWithInventory()
-        ShowInventoryList()
-        SelectLastInventory()
-        strBtnShowHideTVDisabledObjectsStatus = "Hide"
-        strBtnShowHideTVNodesTestZeroStatus = "Hide"
-        strBtnShowHideTVNodesLevel0RiskStatus = "Show"
-        strBtnShowHideTVNodesLevel1RiskStatus = "Show"
-        strBtnShowHideTVNodesLevel2RiskStatus = "Show"
-        strBtnShowHideTVNodesLevel3RiskStatus = "Show"
-        strBtnShowHideTVNodesLevel4RiskStatus = "Show"
-        strBtnShowHideTVNodesLevel5RiskStatus = "Show"
-        lngIDInventory = 0
         strErrorsBefore = ErrorLogText()
-        Dim frmScreen As New T
-        frmScreen.Show()
-        Application.DoEvents()
-        Assert.Equal(CLng(QueryScalar("SELECT MAX(IDInventory) FROM Inventory;")), lngIDInventory)
-        Return frmScreen
+        Dim dicButtons As New Dictionary(Of Type, Func(Of FrmMain, Button)) From {
+            {GetType(FrmGroupsTestResults), Function(f) f.BtnGroupsTestResults},
+            {GetType(FrmComputersTestResults), Function(f) f.BtnComputersTestResults},
+            {GetType(FrmOrganizationalUnitsTestResults), Function(f) f.BtnOrganizationalUnitsTestResults},
+            {GetType(FrmExchangeDevicesTestResults), Function(f) f.BtnExchangeDevicesTestResults}}
+        Return TestSupport.OpenScreen(Of T)(dicButtons(GetType(T)))
     End Function
 
     Private Sub AssertNoNewErrors()

@@ -50,6 +50,8 @@ Public Class StartAndMainWindowTests
         Dim lngIDForestA As Long = GetIDInventory()
         InsertInventoryRecord("forest-b.test", "tester", "")
 
+        ' A new main window, as at start: its Load lists the inventories.
+        MainWindow().Close()
         Dim frmMainWindow As FrmMain = MainWindow()
         frmMainWindow.Show()
         Try

@@ -28,11 +28,28 @@ Public Module TestSupport
             SetDCLogon(Environment.GetEnvironmentVariable("AD_DC_PASSWORD"))
             Assert.True(ExecuteInventory(True), strExecutionStatus & vbLf & ErrorLogText())
         Else
+            ' As a new start of the program: the last start's connection ends first.
+            sqlDBConnection.Close()
             OpenApplicationData(strInventoriedFolder)
             LogIn("Secret1!")
+            SetDCLogon(Environment.GetEnvironmentVariable("AD_DC_PASSWORD"))
         End If
         lngIDInventory = GetIDInventory()
         Return strInventoriedFolder
+    End Function
+
+    ''' <summary>
+    ''' Opens a screen on the open database with its button in the main window, the main window's
+    ''' inventory lists filled as its Load fills them.
+    ''' </summary>
+    Public Function OpenScreen(Of T As Form)(ByVal fnButton As Func(Of FrmMain, Button)) As T
+        Dim frmMainWindow As FrmMain = MainWindow()
+        frmMainWindow.Show()
+        ShowInventoryList()
+        SelectLastInventory()
+        fnButton(frmMainWindow).PerformClick()
+        Application.DoEvents()
+        Return Application.OpenForms.OfType(Of T)().Last()
     End Function
 
     ''' <summary>

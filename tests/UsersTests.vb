@@ -21,22 +21,7 @@ Public Class UsersTests
     Private Function OpenUsersScreen() As FrmUsersTestResults
         StartWithInventory()
         strErrorsBefore = ErrorLogText()
-        SetDCLogon(Environment.GetEnvironmentVariable("AD_DC_PASSWORD"))
-        ShowInventoryList()
-        SelectLastInventory()
-        strSelectedInventoryDomain = MainWindow().CbInventoryForests.SelectedItem.ToString.Trim
-        strBtnShowHideTVDisabledObjectsStatus = "Hide"
-        strBtnShowHideTVNodesTestZeroStatus = "Hide"
-        strBtnShowHideTVNodesLevel0RiskStatus = "Show"
-        strBtnShowHideTVNodesLevel1RiskStatus = "Show"
-        strBtnShowHideTVNodesLevel2RiskStatus = "Show"
-        strBtnShowHideTVNodesLevel3RiskStatus = "Show"
-        strBtnShowHideTVNodesLevel4RiskStatus = "Show"
-        strBtnShowHideTVNodesLevel5RiskStatus = "Show"
-        Dim frmUsers As New FrmUsersTestResults()
-        frmUsers.Show()
-        Application.DoEvents()
-        Return frmUsers
+        Return OpenScreen(Of FrmUsersTestResults)(Function(f) f.BtnUsersTestResults)
     End Function
 
     ''' <summary>The inventory's users (class user), each as its attributes by upper-case name.</summary>
