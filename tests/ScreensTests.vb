@@ -27,16 +27,6 @@ Public Class ScreensTests
         Assert.Equal(strErrorsBefore, ErrorLogText())
     End Sub
 
-    ''' <summary>The nodes attached to the tree, parents before children.</summary>
-    Private Function TreeNodes(ByVal tnNodes As TreeNodeCollection) As List(Of TreeNode)
-        Dim lstNodes As New List(Of TreeNode)
-        For Each tnNode As TreeNode In tnNodes
-            lstNodes.Add(tnNode)
-            lstNodes.AddRange(TreeNodes(tnNode.Nodes))
-        Next
-        Return lstNodes
-    End Function
-
     ''' <summary>The rows shown: the nodes whose parents are all expanded, top to bottom.</summary>
     Private Function OpenRows(ByVal tnNodes As TreeNodeCollection) As List(Of TreeNode)
         Dim lstRows As New List(Of TreeNode)

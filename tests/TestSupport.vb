@@ -86,6 +86,16 @@ Public Module TestSupport
         Return lstCaptions
     End Function
 
+    ''' <summary>The nodes attached to the tree, parents before children.</summary>
+    Public Function TreeNodes(ByVal tnNodes As TreeNodeCollection) As List(Of TreeNode)
+        Dim lstNodes As New List(Of TreeNode)
+        For Each tnNode As TreeNode In tnNodes
+            lstNodes.Add(tnNode)
+            lstNodes.AddRange(TreeNodes(tnNode.Nodes))
+        Next
+        Return lstNodes
+    End Function
+
     Public Sub SetDCLogon(ByVal strPassword As String)
         strDomainToInventory = Environment.GetEnvironmentVariable("AD_DC_DOMAIN")
         strUserLDAPToInventory = Environment.GetEnvironmentVariable("AD_DC_USER")

@@ -58,16 +58,7 @@ Public Class UsersTests
 
     ''' <summary>The shown node whose Name starts with the text (the tree holds attached nodes only).</summary>
     Private Function Node(ByVal frmUsers As FrmUsersTestResults, ByVal strNamePrefix As String) As TreeNode
-        Return AllNodes(frmUsers.TvTestResults.Nodes).FirstOrDefault(Function(tnNode) tnNode.Name.StartsWith(strNamePrefix))
-    End Function
-
-    Private Function AllNodes(ByVal tncNodes As TreeNodeCollection) As List(Of TreeNode)
-        Dim lstNodes As New List(Of TreeNode)
-        For Each tnNode As TreeNode In tncNodes
-            lstNodes.Add(tnNode)
-            lstNodes.AddRange(AllNodes(tnNode.Nodes))
-        Next
-        Return lstNodes
+        Return TreeNodes(frmUsers.TvTestResults.Nodes).FirstOrDefault(Function(tnNode) tnNode.Name.StartsWith(strNamePrefix))
     End Function
 
     ''' <summary>The count a node shows as "... [n]"; -1 for a heading.</summary>
@@ -182,7 +173,7 @@ Public Class UsersTests
             frmUsers.BtnShowHideTVDisabledObjects.PerformClick()
             frmUsers.BtnShowHideTVNodesTestZero.PerformClick()
             Dim tnAllAccounts As TreeNode = Node(frmUsers, "01.00.00.01.00")
-            For Each tnNode As TreeNode In AllNodes(frmUsers.TvTestResults.Nodes).Where(Function(n) NodeCount(n) >= 0)
+            For Each tnNode As TreeNode In TreeNodes(frmUsers.TvTestResults.Nodes).Where(Function(n) NodeCount(n) >= 0)
                 ' The node before lists every account, so a node whose id the list does not read
                 ' would keep those rows.
                 frmUsers.TvTestResults.SelectedNode = tnAllAccounts
@@ -215,7 +206,7 @@ Public Class UsersTests
             Dim btnLevels As Button() = {frmUsers.BtnShowHideTVNodesLevel1Risk, frmUsers.BtnShowHideTVNodesLevel2Risk, frmUsers.BtnShowHideTVNodesLevel3Risk,
                                           frmUsers.BtnShowHideTVNodesLevel4Risk, frmUsers.BtnShowHideTVNodesLevel5Risk}
             For intLevel As Integer = 1 To 5
-                Dim lstShown As List(Of String) = AllNodes(frmUsers.TvTestResults.Nodes).Where(Function(n) n.ImageIndex = intLevel).Select(Function(n) n.Name).ToList()
+                Dim lstShown As List(Of String) = TreeNodes(frmUsers.TvTestResults.Nodes).Where(Function(n) n.ImageIndex = intLevel).Select(Function(n) n.Name).ToList()
                 Assert.NotEmpty(lstShown)
                 btnLevels(intLevel - 1).PerformClick()
                 Assert.All(lstShown, Sub(strName) Assert.Null(Node(frmUsers, strName)))
@@ -229,7 +220,7 @@ Public Class UsersTests
     <Fact>
     Public Sub TreeSearchStepsThroughTheMatchesWithEnter()
         Using frmUsers As FrmUsersTestResults = OpenUsersScreen()
-            Dim lstMatches As List(Of TreeNode) = AllNodes(frmUsers.TvTestResults.Nodes).Where(Function(n) n.Text.ToUpper.Contains("LOCKED")).ToList()
+            Dim lstMatches As List(Of TreeNode) = TreeNodes(frmUsers.TvTestResults.Nodes).Where(Function(n) n.Text.ToUpper.Contains("LOCKED")).ToList()
             Assert.True(lstMatches.Count >= 2)
 
             frmUsers.TxtBoxTextToFind.Text = "locked"
