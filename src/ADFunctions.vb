@@ -803,8 +803,7 @@ Module ADFunctions
                 ' VB gives And higher precedence than Or, so each "" And type pair is one clause.
                 ' A property with no schema syntax lands here when its .NET type is System.String
                 ' or System.Object[]. Multiple values are joined as "a;b;" with a trailing
-                ' semicolon. Single quotes are doubled so the text can sit inside a single-quoted
-                ' SQL literal.
+                ' semicolon.
                 If strParamPropertyDataType(2) = "2.5.5.1" Or strParamPropertyDataType(2) = "2.5.5.2" Or strParamPropertyDataType(2) = "2.5.5.3" Or strParamPropertyDataType(2) = "2.5.5.4" Or strParamPropertyDataType(2) = "2.5.5.5" Or strParamPropertyDataType(2) = "2.5.5.6" Or strParamPropertyDataType(2) = "2.5.5.12" Or strParamPropertyDataType(2) = "" And strParamPropertyDataType(4) = "System.String" Or strParamPropertyDataType(2) = "" And strParamPropertyDataType(4) = "System.Object[]" Then
                     ' PropertyValueCollection.Value returns the single value when Count is 1 and
                     ' an object array when Count is greater. That is why the multi-value branches
@@ -817,7 +816,6 @@ Module ADFunctions
                             strPropertyValue = strPropertyValue & objParamPropertyObject.Value(intValueIndex - 1).ToString & ";"
                         Next
                     End If
-                    strPropertyValue = strPropertyValue.Replace("'", "''")
 
                 ElseIf strParamPropertyDataType(2) = "2.5.5.7" Then
                     If strParamPropertyDataType(4) = "System.String" Then
@@ -829,7 +827,6 @@ Module ADFunctions
                                 strPropertyValue = strPropertyValue & objParamPropertyObject.Value(intValueIndex - 1).ToString & ";"
                             Next
                         End If
-                        strPropertyValue = strPropertyValue.Replace("'", "''")
                     Else
                         strPropertyValue = ""
                         For Each objDnWithBinary As Object In objParamPropertyObject
@@ -1614,8 +1611,6 @@ Module ADFunctions
                     End If
 
                     If strAdminDescription.Trim.Length > 0 Or strDescription.Trim.Length > 0 Then
-                        strAdminDescription = strAdminDescription.Replace("'", "''")
-                        strDescription = strDescription.Replace("'", "''")
 
                         strAttributeValue = ""
                         ' The combined text only decides between storing adminDescription and "".

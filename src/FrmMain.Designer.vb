@@ -54,7 +54,6 @@ Partial Class FrmMain
         Me.TvADObjects = New System.Windows.Forms.TreeView()
         Me.TTFormControlsToolTips = New System.Windows.Forms.ToolTip(Me.components)
         Me.TmrInventoryStatus = New System.Windows.Forms.Timer(Me.components)
-        Me.TmrReportsProgress = New System.Windows.Forms.Timer(Me.components)
         Me.PnlTop.SuspendLayout()
         Me.PnlMenu.SuspendLayout()
         Me.GbInventory.SuspendLayout()
@@ -408,10 +407,6 @@ Partial Class FrmMain
         '
         Me.TmrInventoryStatus.Interval = 500
         '
-        'TmrReportsProgress
-        '
-        Me.TmrReportsProgress.Interval = 500
-        '
         'FrmMain
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(7.0!, 15.0!)
@@ -466,5 +461,4 @@ Partial Class FrmMain
     Friend WithEvents TvADObjects As System.Windows.Forms.TreeView
     Friend WithEvents TTFormControlsToolTips As System.Windows.Forms.ToolTip
     Friend WithEvents TmrInventoryStatus As System.Windows.Forms.Timer
-    Friend WithEvents TmrReportsProgress As System.Windows.Forms.Timer
 End Class

@@ -50,7 +50,6 @@ Public Class FrmMain
     End Sub
 
     Public Sub HideReportsProgressPanel()
-        TmrReportsProgress.Stop()
         PnlReportsProgress.Visible = False
     End Sub
 
@@ -221,20 +220,14 @@ Public Class FrmMain
 #Region "Report"
     Private Sub BtnCreateReport_Click(sender As Object, e As EventArgs) Handles BtnCreateReport.Click
         SetSelectedInventory()
-        ' InformationExport counts seven sheets, the save and the outline pass.
-        intTotalNumberOfReports = 9
-        intNumberOfReportsGenerated = 0
         LblReportsProgress.Text = "Creating the report..."
         PnlReportsProgress.Visible = True
-        TmrReportsProgress.Start()
+        ' InformationExport runs on this thread, so the panel is painted before it starts.
+        PnlReportsProgress.Refresh()
         SetButtonsEnabled(False)
         InformationExport()
         HideReportsProgressPanel()
         EnableAllButtons()
-    End Sub
-
-    Private Sub TmrReportsProgress_Tick(sender As Object, e As EventArgs) Handles TmrReportsProgress.Tick
-        LblReportsProgress.Text = "Creating the report: " & intNumberOfReportsGenerated & " of " & intTotalNumberOfReports & " steps done"
     End Sub
 #End Region
 

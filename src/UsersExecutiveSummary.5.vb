@@ -255,9 +255,9 @@ Partial Module UsersExecutiveSummary
                     .OBJECTCATEGORY = readerObjects.GetString(68),
                     .OBJECTCLASS = readerObjects.GetString(69)
                 }
-                ' Exact, case-sensitive match after trimming. "TRUE" gives True. "True", '' or
-                ' anything else gives False.
-                If readerObjects.GetString(3).Trim() = "TRUE" Then
+                ' TRUE in any case (the inventory stores True or False), after trimming, gives
+                ' True. '' or anything else gives False.
+                If readerObjects.GetString(3).Trim().ToUpper = "TRUE" Then
                     objUsersAttributes.ACCOUNTLOCKED = True
                 Else
                     objUsersAttributes.ACCOUNTLOCKED = False

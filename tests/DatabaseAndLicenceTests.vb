@@ -44,9 +44,11 @@ Public Class DatabaseAndLicenceTests
             Assert.Equal("Tester", clLicenseInformation.strCustomerName)
             Assert.Contains("InvalidSignature", clLicenseInformation.strInvalidLicenseReason)
 
-            File.WriteAllText("license.lic", "<License><Type>Standard</Type><Expiration>2020-01-01T00:00:00Z</Expiration></License>")
+            ' A malformed Standard file must not lift the Trial limit either.
+            File.WriteAllText("license.lic", "<License><Type>Standard</Type><Expiration>x</Expiration></License>")
             Assert.Equal(intAppMode_FREE, GetApplicationOperatingMode())
-            Assert.Contains("LicenseExpired", clLicenseInformation.strInvalidLicenseReason)
+            File.WriteAllText("license.lic", "<License><Type>Standard</Type><AdditionalAttributes><Attribute>x</Attribute></AdditionalAttributes></License>")
+            Assert.Equal(intAppMode_FREE, GetApplicationOperatingMode())
         Finally
             Directory.SetCurrentDirectory(strPreviousDirectory)
         End Try

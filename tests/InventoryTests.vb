@@ -37,6 +37,8 @@ Public Class InventoryTests
         Assert.Matches("^\d{4}-\d\d-\d\d \d\d:\d\d:\d\dZ$", StoredValue("Alice Smith", "whenCreated"))
         Assert.Matches("^\d{4}-\d\d-\d\d \d\d:\d\d:\d\dZ$", StoredValue("Alice Smith", "pwdLastSet"))
         Assert.Equal("512", StoredValue("Alice Smith", "userAccountControl"))
+        Assert.Equal("Alice's iPad", QueryScalar("SELECT AV.Value FROM AttributeValue AV INNER JOIN ADObjectAttribute A ON (A.IDValue = AV.IDValue) " &
+                                                 "INNER JOIN AttributeName AN ON (A.IDName = AN.IDName) WHERE AN.Name = 'msExchDeviceFriendlyName' AND AV.Value LIKE 'Alice%';"))
         Assert.Equal("Windows2008R2Forest 4 dc1.corp.example.test;", QueryScalar("SELECT ForestMode || ' ' || ForestModeLevel || ' ' || GlobalCatalogs FROM Forest;"))
     End Sub
 

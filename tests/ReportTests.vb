@@ -6,20 +6,17 @@ Imports DocumentFormat.OpenXml.Spreadsheet
 Public Class ReportTests
 
     ''' <summary>
-    ''' Makes the report as FrmMain's report button does, from the inventory selected in the main
+    ''' Makes the report with FrmMain's report button, from the inventory selected in the main
     ''' window's combos, and checks that it logged no error; returns the file it wrote, or Nothing.
     ''' </summary>
     Private Function RunReport() As String
+        Dim frmMainWindow As FrmMain = MainWindow()
+        frmMainWindow.Show()
         ShowInventoryList()
         SelectLastInventory()
-        strSelectedInventoryDomain = MainWindow().CbInventoryForests.SelectedItem.ToString.Trim
-        strSelectedInventoryDate = MainWindow().CBInventoryDatesByForest.SelectedItem.ToString.Trim
-        lngIDInventory = GetSelectedInventoryID(strSelectedInventoryDomain, strSelectedInventoryDate)
-        intTotalNumberOfReports = 9
-        intNumberOfReportsGenerated = 0
         Dim lstBefore As String() = Directory.GetFiles(strReportPath)
         Dim lngErrorsBefore As Long = ErrorsOtherThanOpeningTheFile()
-        InformationExport()
+        frmMainWindow.BtnCreateReport.PerformClick()
         Assert.True(lngErrorsBefore = ErrorsOtherThanOpeningTheFile(), ErrorLogText())
         Return Directory.GetFiles(strReportPath).Except(lstBefore).SingleOrDefault()
     End Function
@@ -45,6 +42,16 @@ Public Class ReportTests
         Using xlsxFile As SpreadsheetDocument = SpreadsheetDocument.Open(strFile, False)
             Return xlsxFile.WorkbookPart.Workbook.Descendants(Of Sheet)().Select(Function(s) s.Name.Value).ToList()
         End Using
+    End Function
+
+    ''' <summary>The detail sheet whose title (in C2) is the one given.</summary>
+    Private Function DetailSheet(ByVal dicCells As Dictionary(Of String, String), ByVal strTitle As String) As String
+        Return dicCells.First(Function(c) c.Key.EndsWith("!C2") AndAlso c.Value.Trim = strTitle).Key.Split("!"c)(0)
+    End Function
+
+    ''' <summary>The row numbers of a sheet's column whose cell holds the value.</summary>
+    Private Function RowsWith(ByVal dicCells As Dictionary(Of String, String), ByVal strSheet As String, ByVal strColumn As String, ByVal strValue As String) As List(Of String)
+        Return dicCells.Where(Function(c) c.Key.StartsWith(strSheet & "!" & strColumn) AndAlso c.Value = strValue).Select(Function(c) c.Key.Substring(strSheet.Length + 2)).ToList()
     End Function
 
     Private Function ErrorsOtherThanOpeningTheFile() As Long
@@ -78,6 +85,15 @@ Public Class ReportTests
             Dim strTitleCell As String = dicCells.First(Function(c) c.Key.StartsWith("Users!A") AndAlso c.Value = strTitle).Key
             Assert.Equal(QueryScalar("SELECT TestRiskLevel_Enabled FROM ClassAttributeRiskLevel WHERE TestName = '" & strTest & "';").ToString, dicCells(strTitleCell.Replace("!A", "!B")))
         Next
+
+        ' The locked account counts and is listed as locked, not as unlocked.
+        Assert.Equal("1", dicCells("Users!C" & RowsWith(dicCells, "Users", "A", "Locked Accounts").Single()))
+        Assert.Single(RowsWith(dicCells, DetailSheet(dicCells, "Locked Accounts"), "B", "grace.hall"))
+        Assert.Empty(RowsWith(dicCells, DetailSheet(dicCells, "UnLocked Accounts"), "B", "grace.hall"))
+        ' Computers that logged on: an old OS in the lifecycle sheet, one with none in its own.
+        Dim strSheet As String = DetailSheet(dicCells, "Computer Operating System Lifecycle (active in the last 90 days)")
+        Assert.Equal("Windows Server 2012 R2 Standard", dicCells(strSheet & "!B" & RowsWith(dicCells, strSheet, "H", "SRV-WEB01").Single()))
+        Assert.Single(RowsWith(dicCells, DetailSheet(dicCells, "Computers With Unknown Operating System (active in the last 90 days)"), "B", "NAS-002"))
     End Sub
 
     <Fact>

@@ -1,7 +1,7 @@
-' Stand-in for the Standard.Licensing library (not served here). A licence is read from its XML
-' text (Type, Expiration, AdditionalAttributes/Attribute name=...). The expiry check is real; the
-' signature check always fails, since nothing here can verify the maker's signature, so no
-' licence file ever passes validation.
+' Stand-in for the Standard.Licensing library (not served here). Load reads a licence's whole XML
+' text (Type, Expiration, AdditionalAttributes/Attribute name=...) and throws on a malformed one.
+' The expiry check is real; the signature check always fails, since nothing here can verify the
+' maker's signature, so no licence file ever passes validation.
 Imports System.Globalization
 Imports System.Xml.Linq
 Imports Standard.Licensing.Validation
@@ -31,10 +31,12 @@ Namespace Standard.Licensing
     End Class
 
     Public Class License
-        Private ReadOnly xeLicense As XElement
-
+        ' Load reads the whole text, so a malformed file fails there and nothing read later throws.
         Private Sub New(xeLicense As XElement)
-            Me.xeLicense = xeLicense
+            Type = CType([Enum].Parse(GetType(LicenseType), xeLicense.Element("Type").Value, True), LicenseType)
+            Dim xeExpiration = xeLicense.Element("Expiration")
+            Expiration = If(xeExpiration Is Nothing, DateTime.MaxValue, DateTime.Parse(xeExpiration.Value, CultureInfo.InvariantCulture, DateTimeStyles.AssumeUniversal Or DateTimeStyles.AdjustToUniversal))
+            AdditionalAttributes = New LicenseAttributes(xeLicense.Element("AdditionalAttributes"))
         End Sub
 
         Public Shared Function Load(xmlString As String) As License
@@ -42,24 +44,8 @@ Namespace Standard.Licensing
         End Function
 
         Public ReadOnly Property Type As LicenseType
-            Get
-                Return CType([Enum].Parse(GetType(LicenseType), xeLicense.Element("Type").Value, True), LicenseType)
-            End Get
-        End Property
-
         Public ReadOnly Property Expiration As DateTime
-            Get
-                Dim xeExpiration = xeLicense.Element("Expiration")
-                If xeExpiration Is Nothing Then Return DateTime.MaxValue
-                Return DateTime.Parse(xeExpiration.Value, CultureInfo.InvariantCulture, DateTimeStyles.AssumeUniversal Or DateTimeStyles.AdjustToUniversal)
-            End Get
-        End Property
-
         Public ReadOnly Property AdditionalAttributes As LicenseAttributes
-            Get
-                Return New LicenseAttributes(xeLicense.Element("AdditionalAttributes"))
-            End Get
-        End Property
 
         Public Function Validate() As ValidationChain
             Return New ValidationChain(Me)
