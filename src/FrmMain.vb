@@ -19,11 +19,19 @@ Public Class FrmMain
     End Sub
 
     Private Sub CbInventoryForests_SelectedIndexChanged(sender As Object, e As EventArgs) Handles CbInventoryForests.SelectedIndexChanged
-        UpdateInventoryDatesComboBox(SelectRecords.GetInventoryInfo())
+        Try
+            UpdateInventoryDatesComboBox(SelectRecords.GetInventoryInfo())
+        Catch ex As Exception
+            InsertRecords.InsertErrorLog(System.Reflection.MethodBase.GetCurrentMethod().Name, PublicVariables.strProcedure, ex)
+        End Try
     End Sub
 
     Private Sub CBInventoryDatesByForest_SelectedIndexChanged(sender As Object, e As EventArgs) Handles CBInventoryDatesByForest.SelectedIndexChanged
-        SetSelectedInventory()
+        Try
+            SetSelectedInventory()
+        Catch ex As Exception
+            InsertRecords.InsertErrorLog(System.Reflection.MethodBase.GetCurrentMethod().Name, PublicVariables.strProcedure, ex)
+        End Try
     End Sub
 
     ''' <summary>
@@ -72,29 +80,53 @@ Public Class FrmMain
     End Sub
 
     Private Sub BtnUsersTestResults_Click(sender As Object, e As EventArgs) Handles BtnUsersTestResults.Click
-        ShowTestResultsForm(New FrmUsersTestResults)
+        Try
+            ShowTestResultsForm(New FrmUsersTestResults)
+        Catch ex As Exception
+            InsertRecords.InsertErrorLog(System.Reflection.MethodBase.GetCurrentMethod().Name, PublicVariables.strProcedure, ex)
+        End Try
     End Sub
 
     Private Sub BtnGroupsTestResults_Click(sender As Object, e As EventArgs) Handles BtnGroupsTestResults.Click
-        ShowTestResultsForm(New FrmGroupsTestResults)
+        Try
+            ShowTestResultsForm(New FrmGroupsTestResults)
+        Catch ex As Exception
+            InsertRecords.InsertErrorLog(System.Reflection.MethodBase.GetCurrentMethod().Name, PublicVariables.strProcedure, ex)
+        End Try
     End Sub
 
     Private Sub BtnComputersTestResults_Click(sender As Object, e As EventArgs) Handles BtnComputersTestResults.Click
-        ShowTestResultsForm(New FrmComputersTestResults)
+        Try
+            ShowTestResultsForm(New FrmComputersTestResults)
+        Catch ex As Exception
+            InsertRecords.InsertErrorLog(System.Reflection.MethodBase.GetCurrentMethod().Name, PublicVariables.strProcedure, ex)
+        End Try
     End Sub
 
     Private Sub BtnOrganizationalUnitsTestResults_Click(sender As Object, e As EventArgs) Handles BtnOrganizationalUnitsTestResults.Click
-        ShowTestResultsForm(New FrmOrganizationalUnitsTestResults)
+        Try
+            ShowTestResultsForm(New FrmOrganizationalUnitsTestResults)
+        Catch ex As Exception
+            InsertRecords.InsertErrorLog(System.Reflection.MethodBase.GetCurrentMethod().Name, PublicVariables.strProcedure, ex)
+        End Try
     End Sub
 
     Private Sub BtnExchangeDevicesTestResults_Click(sender As Object, e As EventArgs) Handles BtnExchangeDevicesTestResults.Click
-        ShowTestResultsForm(New FrmExchangeDevicesTestResults)
+        Try
+            ShowTestResultsForm(New FrmExchangeDevicesTestResults)
+        Catch ex As Exception
+            InsertRecords.InsertErrorLog(System.Reflection.MethodBase.GetCurrentMethod().Name, PublicVariables.strProcedure, ex)
+        End Try
     End Sub
 
     Private Sub BtnAbout_Click(sender As Object, e As EventArgs) Handles BtnAbout.Click
-        Using frmAbout As New FrmApplicationInformation
-            frmAbout.ShowDialog(Me)
-        End Using
+        Try
+            Using frmAbout As New FrmApplicationInformation
+                frmAbout.ShowDialog(Me)
+            End Using
+        Catch ex As Exception
+            InsertRecords.InsertErrorLog(System.Reflection.MethodBase.GetCurrentMethod().Name, PublicVariables.strProcedure, ex)
+        End Try
     End Sub
 
 #Region "Inventory"
@@ -102,29 +134,33 @@ Public Class FrmMain
     Private boolInventoryDone As Boolean
 
     Private Sub BtnStartInventory_Click(sender As Object, e As EventArgs) Handles BtnStartInventory.Click
-        boolInventoryLogOnToAForest = RbOtherForest.Checked
-        If boolInventoryLogOnToAForest Then
-            If TxtDomain.Text.Trim.Length = 0 Or TxtUser.Text.Trim.Length = 0 Or TxtPassword.Text.Length = 0 Then
-                MessageBox.Show(Me, "Enter the domain, the user and the password of the forest to inventory.", "Inventory", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                Exit Sub
+        Try
+            boolInventoryLogOnToAForest = RbOtherForest.Checked
+            If boolInventoryLogOnToAForest Then
+                If TxtDomain.Text.Trim.Length = 0 Or TxtUser.Text.Trim.Length = 0 Or TxtPassword.Text.Length = 0 Then
+                    MessageBox.Show(Me, "Enter the domain, the user and the password of the forest to inventory.", "Inventory", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    Exit Sub
+                End If
+                strDomainToInventory = TxtDomain.Text.Trim
+                strUserLDAPToInventory = TxtUser.Text.Trim
+                strPasswdUserLDAPToInventory = TxtPassword.Text
+            Else
+                strDomainToInventory = Nothing
+                strUserLDAPToInventory = Nothing
+                strPasswdUserLDAPToInventory = Nothing
             End If
-            strDomainToInventory = TxtDomain.Text.Trim
-            strUserLDAPToInventory = TxtUser.Text.Trim
-            strPasswdUserLDAPToInventory = TxtPassword.Text
-        Else
-            strDomainToInventory = Nothing
-            strUserLDAPToInventory = Nothing
-            strPasswdUserLDAPToInventory = Nothing
-        End If
 
-        SetButtonsEnabled(False)
-        BtnCancelInventory.Enabled = True
-        TvADObjects.Nodes.Clear()
-        boolInventoryExecutionCanceled = False
-        boolMainThreadInExecution = True
-        thrMainThread = New Threading.Thread(AddressOf RunInventory) With {.IsBackground = True}
-        thrMainThread.Start()
-        TmrInventoryStatus.Start()
+            SetButtonsEnabled(False)
+            BtnCancelInventory.Enabled = True
+            TvADObjects.Nodes.Clear()
+            boolInventoryExecutionCanceled = False
+            boolMainThreadInExecution = True
+            thrMainThread = New Threading.Thread(AddressOf RunInventory) With {.IsBackground = True}
+            thrMainThread.Start()
+            TmrInventoryStatus.Start()
+        Catch ex As Exception
+            InsertRecords.InsertErrorLog(System.Reflection.MethodBase.GetCurrentMethod().Name, PublicVariables.strProcedure, ex)
+        End Try
     End Sub
 
     ''' <summary>
@@ -141,32 +177,40 @@ Public Class FrmMain
     End Sub
 
     Private Sub BtnCancelInventory_Click(sender As Object, e As EventArgs) Handles BtnCancelInventory.Click
-        boolInventoryExecutionCanceled = True
-        BtnCancelInventory.Enabled = False
+        Try
+            boolInventoryExecutionCanceled = True
+            BtnCancelInventory.Enabled = False
+        Catch ex As Exception
+            InsertRecords.InsertErrorLog(System.Reflection.MethodBase.GetCurrentMethod().Name, PublicVariables.strProcedure, ex)
+        End Try
     End Sub
 
     Private Sub TmrInventoryStatus_Tick(sender As Object, e As EventArgs) Handles TmrInventoryStatus.Tick
-        If clPresentInventoryStats IsNot Nothing Then
-            LblExecutionStatus.Text = strExecutionStatus & "  (Domains: " & clPresentInventoryStats.PresentNumberOfForestDomains &
-                " - DCs: " & clPresentInventoryStats.PresentNumberOfDomainDCs & "/" & clPresentInventoryStats.TotalNumberOfDomainDCs &
-                " - Objects: " & clPresentInventoryStats.PresentNumberOfDCObjects & "/" & clPresentInventoryStats.TotalNumberOfDCObjects & ")"
-        Else
-            LblExecutionStatus.Text = strExecutionStatus
-        End If
-        If boolMainThreadInExecution Then Exit Sub
+        Try
+            If clPresentInventoryStats IsNot Nothing Then
+                LblExecutionStatus.Text = strExecutionStatus & "  (Domains: " & clPresentInventoryStats.PresentNumberOfForestDomains &
+                    " - DCs: " & clPresentInventoryStats.PresentNumberOfDomainDCs & "/" & clPresentInventoryStats.TotalNumberOfDomainDCs &
+                    " - Objects: " & clPresentInventoryStats.PresentNumberOfDCObjects & "/" & clPresentInventoryStats.TotalNumberOfDCObjects & ")"
+            Else
+                LblExecutionStatus.Text = strExecutionStatus
+            End If
+            If boolMainThreadInExecution Then Exit Sub
 
-        TmrInventoryStatus.Stop()
-        BtnCancelInventory.Enabled = False
-        If boolInventoryDone Then
-            ActivateBDAnalize()
-            ShowInventoryList()
-            SelectLastInventory()
-            SetSelectedInventory()
-            ShowInventoryTree()
-        ElseIf Not boolInventoryExecutionCanceled Then
-            MessageBox.Show(Me, strExecutionStatus, "Inventory", MessageBoxButtons.OK, MessageBoxIcon.Error)
-        End If
-        EnableAllButtons()
+            TmrInventoryStatus.Stop()
+            BtnCancelInventory.Enabled = False
+            If boolInventoryDone Then
+                ActivateBDAnalize()
+                ShowInventoryList()
+                SelectLastInventory()
+                SetSelectedInventory()
+                ShowInventoryTree()
+            ElseIf Not boolInventoryExecutionCanceled Then
+                MessageBox.Show(Me, strExecutionStatus, "Inventory", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End If
+            EnableAllButtons()
+        Catch ex As Exception
+            InsertRecords.InsertErrorLog(System.Reflection.MethodBase.GetCurrentMethod().Name, PublicVariables.strProcedure, ex)
+        End Try
     End Sub
 
     ''' <summary>
@@ -219,15 +263,19 @@ Public Class FrmMain
 
 #Region "Report"
     Private Sub BtnCreateReport_Click(sender As Object, e As EventArgs) Handles BtnCreateReport.Click
-        SetSelectedInventory()
-        LblReportsProgress.Text = "Creating the report..."
-        PnlReportsProgress.Visible = True
-        ' InformationExport runs on this thread, so the panel is painted before it starts.
-        PnlReportsProgress.Refresh()
-        SetButtonsEnabled(False)
-        InformationExport()
-        HideReportsProgressPanel()
-        EnableAllButtons()
+        Try
+            SetSelectedInventory()
+            LblReportsProgress.Text = "Creating the report..."
+            PnlReportsProgress.Visible = True
+            ' InformationExport runs on this thread, so the panel is painted before it starts.
+            PnlReportsProgress.Refresh()
+            SetButtonsEnabled(False)
+            InformationExport()
+            HideReportsProgressPanel()
+            EnableAllButtons()
+        Catch ex As Exception
+            InsertRecords.InsertErrorLog(System.Reflection.MethodBase.GetCurrentMethod().Name, PublicVariables.strProcedure, ex)
+        End Try
     End Sub
 #End Region
 

@@ -22,9 +22,17 @@ Public Module InventoryExecution
         lstClassNames.Clear()
         lstADObjGUID.Clear()
         lstHashSetAttributeNames.Clear()
-        lngADOtherObjectsCount = 0 : lngADMsExchActiveSyncDeviceCount = 0 : lngADDnsNodeCount = 0
-        lngADDnsZoneCount = 0 : lngADContactCount = 0 : lngADPrintQueueCount = 0 : lngADUserCount = 0
-        lngADComputerCount = 0 : lngADGroupCount = 0 : lngADContainerCount = 0 : lngADOrganizationalUnitCount = 0
+        lngADOtherObjectsCount = 0
+        lngADMsExchActiveSyncDeviceCount = 0
+        lngADDnsNodeCount = 0
+        lngADDnsZoneCount = 0
+        lngADContactCount = 0
+        lngADPrintQueueCount = 0
+        lngADUserCount = 0
+        lngADComputerCount = 0
+        lngADGroupCount = 0
+        lngADContainerCount = 0
+        lngADOrganizationalUnitCount = 0
         lngDomainLockoutDurationInSeconds = 0
         lngMaxPwdAge = 0
 

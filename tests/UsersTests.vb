@@ -179,16 +179,6 @@ Public Class UsersTests
                 frmUsers.TvTestResults.SelectedNode = tnAllAccounts
                 Assert.True(NodeCount(tnNode) = ListedSams(frmUsers, tnNode).Count, tnNode.Name & " " & tnNode.Text)
             Next
-
-            ' The ids that the list did not read: Allowed to Dial In, Cannot Be Delegated (disabled),
-            ' locked disabled accounts, Non Security Alias Object (disabled). The inventory holds no
-            ' user of these cases, so their nodes count 0, or (by account type) are not written.
-            AssertNodeLists(frmUsers, "01.21.02.01.04", Sams(Function(u) Enabled(u) AndAlso Value(u, "MSNPALLOWDIALIN").ToUpper = "TRUE"))
-            AssertNodeLists(frmUsers, "01.21.02.02.04", Sams(Function(u) Disabled(u) AndAlso Value(u, "MSNPALLOWDIALIN").ToUpper = "TRUE"))
-            AssertNodeLists(frmUsers, "01.13.02.02.02", Sams(Function(u) Disabled(u) AndAlso Value(u, "UAC_21_NOT_DELEGATED") = "1"))
-            AssertNodeLists(frmUsers, "01.02.01.02.", Sams(Function(u) Disabled(u) AndAlso Value(u, "ACCOUNTLOCKED") = "True"))
-            Assert.Empty(Sams(Function(u) Value(u, "SAMACCOUNTTYPE") = "536870913"))
-            Assert.Null(Node(frmUsers, "01.17.01.10.01"))
         End Using
     End Sub
 

@@ -7,7 +7,6 @@ Imports System.Windows.Forms
 Namespace FontAwesome.Sharp
 
     Public Enum IconChar
-        None = 0
         Box
         Desktop
         Folder
@@ -23,9 +22,7 @@ Namespace FontAwesome.Sharp
 
     Public Enum IconFont
         Auto
-        Solid
         Regular
-        Brands
     End Enum
 
     Public Class IconButton

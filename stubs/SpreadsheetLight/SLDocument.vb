@@ -128,11 +128,6 @@ Namespace SpreadsheetLight
             Return True
         End Function
 
-        Public Function SetCellValue(rowIndex As Integer, columnIndex As Integer, data As Double) As Boolean
-            current.GetCell(rowIndex, columnIndex).Value = data
-            Return True
-        End Function
-
         ' The date is stored as its serial number and shown with the given format.
         Public Function SetCellValue(rowIndex As Integer, columnIndex As Integer, data As DateTime, format As String) As Boolean
             Dim cell As SLCell = current.GetCell(rowIndex, columnIndex)

@@ -9,11 +9,7 @@ Imports Novell.Directory.Ldap
 Namespace System.DirectoryServices.ActiveDirectory
 
     Public Enum DirectoryContextType
-        Domain = 0
         Forest = 1
-        DirectoryServer = 2
-        ConfigurationSet = 3
-        ApplicationPartition = 4
     End Enum
 
     Public Enum ForestMode
@@ -65,15 +61,13 @@ Namespace System.DirectoryServices.ActiveDirectory
 
     Public Class DirectoryContext
         Public Sub New(contextType As DirectoryContextType, name As String, username As String, password As String)
-            Me.ContextType = contextType
             Me.Name = name
             Me.UserName = username
             Me.Password = password
         End Sub
 
-        Public ReadOnly Property ContextType As DirectoryContextType
-        Public ReadOnly Property Name As String
-        Public ReadOnly Property UserName As String
+        Friend ReadOnly Name As String
+        Friend ReadOnly UserName As String
         Friend ReadOnly Password As String
     End Class
 
@@ -238,9 +232,6 @@ Namespace System.DirectoryServices.ActiveDirectory
             End Get
         End Property
 
-        Public Overrides Function ToString() As String
-            Return Name
-        End Function
     End Class
 
     Public Class Domain
@@ -339,9 +330,6 @@ Namespace System.DirectoryServices.ActiveDirectory
             End Get
         End Property
 
-        Public Overrides Function ToString() As String
-            Return Name
-        End Function
     End Class
 
     Public Class DomainController
@@ -487,9 +475,6 @@ Namespace System.DirectoryServices.ActiveDirectory
             Return (CInt("0" & Ds.FirstValue(ntds, "options")) And 1) <> 0
         End Function
 
-        Public Overrides Function ToString() As String
-            Return Name
-        End Function
     End Class
 
     Public Class GlobalCatalog
@@ -505,9 +490,6 @@ Namespace System.DirectoryServices.ActiveDirectory
             Name = partitionName
         End Sub
         Public ReadOnly Property Name As String
-        Public Overrides Function ToString() As String
-            Return Name
-        End Function
     End Class
 
     Public Class ActiveDirectorySchema
@@ -516,9 +498,6 @@ Namespace System.DirectoryServices.ActiveDirectory
         End Sub
         ''' <summary>The schema partition's DN.</summary>
         Public ReadOnly Property Name As String
-        Public Overrides Function ToString() As String
-            Return Name
-        End Function
     End Class
 
     Public Class ActiveDirectorySite
@@ -526,9 +505,6 @@ Namespace System.DirectoryServices.ActiveDirectory
             Name = siteName
         End Sub
         Public ReadOnly Property Name As String
-        Public Overrides Function ToString() As String
-            Return Name
-        End Function
     End Class
 
     Public Class ReplicationConnection
@@ -545,11 +521,6 @@ Namespace System.DirectoryServices.ActiveDirectory
         Friend Sub Add(item As Domain)
             InnerList.Add(item)
         End Sub
-        Default Public ReadOnly Property Item(index As Integer) As Domain
-            Get
-                Return DirectCast(InnerList(index), Domain)
-            End Get
-        End Property
     End Class
 
     Public Class DomainControllerCollection
@@ -557,11 +528,6 @@ Namespace System.DirectoryServices.ActiveDirectory
         Friend Sub Add(item As DomainController)
             InnerList.Add(item)
         End Sub
-        Default Public ReadOnly Property Item(index As Integer) As DomainController
-            Get
-                Return DirectCast(InnerList(index), DomainController)
-            End Get
-        End Property
     End Class
 
     Public Class GlobalCatalogCollection
@@ -569,11 +535,6 @@ Namespace System.DirectoryServices.ActiveDirectory
         Friend Sub Add(item As GlobalCatalog)
             InnerList.Add(item)
         End Sub
-        Default Public ReadOnly Property Item(index As Integer) As GlobalCatalog
-            Get
-                Return DirectCast(InnerList(index), GlobalCatalog)
-            End Get
-        End Property
     End Class
 
     Public Class ApplicationPartitionCollection
@@ -581,11 +542,6 @@ Namespace System.DirectoryServices.ActiveDirectory
         Friend Sub Add(item As ApplicationPartition)
             InnerList.Add(item)
         End Sub
-        Default Public ReadOnly Property Item(index As Integer) As ApplicationPartition
-            Get
-                Return DirectCast(InnerList(index), ApplicationPartition)
-            End Get
-        End Property
     End Class
 
     Public Class ReadOnlySiteCollection
@@ -593,11 +549,6 @@ Namespace System.DirectoryServices.ActiveDirectory
         Friend Sub Add(item As ActiveDirectorySite)
             InnerList.Add(item)
         End Sub
-        Default Public ReadOnly Property Item(index As Integer) As ActiveDirectorySite
-            Get
-                Return DirectCast(InnerList(index), ActiveDirectorySite)
-            End Get
-        End Property
     End Class
 
     Public Class ReplicationConnectionCollection
@@ -605,11 +556,6 @@ Namespace System.DirectoryServices.ActiveDirectory
         Friend Sub Add(item As ReplicationConnection)
             InnerList.Add(item)
         End Sub
-        Default Public ReadOnly Property Item(index As Integer) As ReplicationConnection
-            Get
-                Return DirectCast(InnerList(index), ReplicationConnection)
-            End Get
-        End Property
     End Class
 
     Public Class ActiveDirectoryRoleCollection
@@ -617,11 +563,6 @@ Namespace System.DirectoryServices.ActiveDirectory
         Friend Sub Add(item As ActiveDirectoryRole)
             InnerList.Add(item)
         End Sub
-        Default Public ReadOnly Property Item(index As Integer) As ActiveDirectoryRole
-            Get
-                Return DirectCast(InnerList(index), ActiveDirectoryRole)
-            End Get
-        End Property
     End Class
 
     Public Class ReadOnlyStringCollection
@@ -632,11 +573,6 @@ Namespace System.DirectoryServices.ActiveDirectory
         Friend Function Contains(item As String) As Boolean
             Return InnerList.Contains(item)
         End Function
-        Default Public ReadOnly Property Item(index As Integer) As String
-            Get
-                Return DirectCast(InnerList(index), String)
-            End Get
-        End Property
     End Class
 
 End Namespace

@@ -9,7 +9,6 @@ Imports Novell.Directory.Ldap
 Namespace System.DirectoryServices
 
     Public Enum AuthenticationTypes
-        None = 0
         Secure = 1
     End Enum
 

@@ -8,8 +8,6 @@ Imports Novell.Directory.Ldap
 Namespace System.DirectoryServices
 
     Public Enum SearchScope
-        Base = 0
-        OneLevel = 1
         Subtree = 2
     End Enum
 
@@ -20,16 +18,17 @@ Namespace System.DirectoryServices
             Me.SearchRoot = searchRoot
         End Sub
 
-        Public Property SearchRoot As DirectoryEntry
+        Private ReadOnly SearchRoot As DirectoryEntry
         Public Property Filter As String = "(objectClass=*)"
         Public Property SearchScope As SearchScope = SearchScope.Subtree
         ''' <summary>Entries a page; FindAll always pages, 1000 a page when this is 0.</summary>
         Public Property PageSize As Integer
 
         Public Function FindOne() As SearchResult
-            Dim results As SearchResultCollection = FindAll()
-            If results.Count = 0 Then Return Nothing
-            Return results(0)
+            For Each result As SearchResult In FindAll()
+                Return result
+            Next
+            Return Nothing
         End Function
 
         ''' <summary>Every match, page by page; referrals are not followed.</summary>
@@ -80,12 +79,6 @@ Namespace System.DirectoryServices
         Friend Sub Add(result As SearchResult)
             InnerList.Add(result)
         End Sub
-
-        Default Public ReadOnly Property Item(index As Integer) As SearchResult
-            Get
-                Return DirectCast(InnerList(index), SearchResult)
-            End Get
-        End Property
 
         Public Sub Dispose() Implements IDisposable.Dispose
         End Sub

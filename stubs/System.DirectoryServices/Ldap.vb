@@ -21,7 +21,6 @@ Namespace System.DirectoryServices
     Friend Class AttributeSyntax
         Public Name As String
         Public Syntax As String
-        Public OmSyntax As String
     End Class
 
     Friend Module Ds
@@ -243,9 +242,9 @@ Namespace System.DirectoryServices
             End SyncLock
             Dim result As New Dictionary(Of String, AttributeSyntax)(StringComparer.OrdinalIgnoreCase)
             Dim schemaDn As String = FirstValue(RootDse(c), "schemaNamingContext")
-            For Each e As LdapEntry In Search(c, schemaDn, LdapConnection.SCOPE_ONE, "(objectClass=attributeSchema)", {"lDAPDisplayName", "attributeSyntax", "oMSyntax"}, 1000)
+            For Each e As LdapEntry In Search(c, schemaDn, LdapConnection.SCOPE_ONE, "(objectClass=attributeSchema)", {"lDAPDisplayName", "attributeSyntax"}, 1000)
                 Dim name As String = FirstValue(e, "lDAPDisplayName")
-                If name <> "" Then result(name) = New AttributeSyntax With {.Name = name, .Syntax = FirstValue(e, "attributeSyntax"), .OmSyntax = FirstValue(e, "oMSyntax")}
+                If name <> "" Then result(name) = New AttributeSyntax With {.Name = name, .Syntax = FirstValue(e, "attributeSyntax")}
             Next
             SyncLock Schemas
                 Schemas(c.Host) = result
