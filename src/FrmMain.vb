@@ -267,9 +267,10 @@ Public Class FrmMain
             SetSelectedInventory()
             LblReportsProgress.Text = "Creating the report..."
             PnlReportsProgress.Visible = True
-            ' InformationExport runs on this thread, so the panel is painted before it starts.
-            PnlReportsProgress.Refresh()
             SetButtonsEnabled(False)
+            ' InformationExport runs on this thread, so the panel is shown and painted before it
+            ' starts.
+            Application.DoEvents()
             InformationExport()
             HideReportsProgressPanel()
             EnableAllButtons()
