@@ -528,6 +528,11 @@ Namespace System.DirectoryServices.ActiveDirectory
         Friend Sub Add(item As DomainController)
             InnerList.Add(item)
         End Sub
+        Default Public ReadOnly Property Item(index As Integer) As DomainController
+            Get
+                Return DirectCast(InnerList(index), DomainController)
+            End Get
+        End Property
     End Class
 
     Public Class GlobalCatalogCollection
