@@ -77,13 +77,12 @@ Public Class ReportTests
         Assert.Equal("Users", dicCells("Executive Summary!A5"))
         Assert.Equal(QueryScalar("SELECT COUNT(*) FROM ADObject O INNER JOIN SchemaClass SC ON (O.IDSchemaClass = SC.IDSchemaClass) WHERE SC.SchemaClassName = 'user';").ToString, dicCells("Executive Summary!B5"))
         ' The disabled user's row in the list of all user accounts.
-        Dim strRow As String = dicCells.First(Function(c) c.Key.StartsWith("U(1)!D") AndAlso c.Value = "Carol White").Key.Substring(6)
+        Dim strRow As String = RowsWith(dicCells, "U(1)", "D", "Carol White").First()
         Assert.Equal("[D]", dicCells("U(1)!B" & strRow))
         ' Each logon-hours finding takes its own risk level.
         For Each strTest As String In {"NotDefined", "Restricted"}
             Dim strTitle As String = If(strTest = "NotDefined", "LogOn Hours - Not Defined", "LogOn Hours - Restricted")
-            Dim strTitleCell As String = dicCells.First(Function(c) c.Key.StartsWith("Users!A") AndAlso c.Value = strTitle).Key
-            Assert.Equal(QueryScalar("SELECT TestRiskLevel_Enabled FROM ClassAttributeRiskLevel WHERE TestName = '" & strTest & "';").ToString, dicCells(strTitleCell.Replace("!A", "!B")))
+            Assert.Equal(QueryScalar("SELECT TestRiskLevel_Enabled FROM ClassAttributeRiskLevel WHERE TestName = '" & strTest & "';").ToString, dicCells("Users!B" & RowsWith(dicCells, "Users", "A", strTitle).First()))
         Next
 
         ' The locked account counts and is listed as locked, not as unlocked.
