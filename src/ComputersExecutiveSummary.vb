@@ -320,7 +320,7 @@ Module ComputersExecutiveSummary
                                     End If
                                     xlsxSDFile.SetCellValue(intComputerFinalRow, 5, clComputerAttributes.OSEndOfSupport)
                                     ' single report line for a Operating System and Build
-                                    xlsxSDFile.SetCellStyle(intComputerFinalRow, 1, intComputerFinalRow, 9, stTotalsRowCellStyle)
+                                    xlsxSDFile.SetCellStyle(intComputerFinalRow, 1, intComputerFinalRow, 11, stTotalsRowCellStyle)
                                     intComputerFinalRow += 1
                                     intComputerLineNumber += 1
                                     xlsxSDFile.SetCellValue(intComputerFinalRow, 1, intComputerLineNumber)
