@@ -35,6 +35,8 @@ Module ConnectAndManage
             pragmaCmd.ExecuteNonQuery()
         Catch ex As Exception
             InsertErrorLog(System.Reflection.MethodBase.GetCurrentMethod.Name, "Procedure", ex)
+            _sqliteDBConnectionReturn?.Dispose()
+            Throw
         End Try
         Return _sqliteDBConnectionReturn
     End Function
@@ -72,6 +74,8 @@ Module ConnectAndManage
 
         Catch ex As Exception
             InsertErrorLog(System.Reflection.MethodBase.GetCurrentMethod.Name, "Function", ex)
+            _sqliteDBConnectionReturn?.Dispose()
+            Throw
         End Try
         Return _sqliteDBConnectionReturn
     End Function
@@ -84,12 +88,15 @@ Module ConnectAndManage
             ' This returns a single row reading "ok" when the file is sound. Otherwise it returns
             ' one row per problem found.
             _sqlcCommQueryText = "PRAGMA integrity_check;"
-            _sqlqQuery = New Microsoft.Data.Sqlite.SqliteCommand(_sqlcCommQueryText, PublicVariables.sqlDBConnection).ExecuteReader()
-            Do While _sqlqQuery.Read()
-                ' Only the first row is needed to tell a pass from a failure.
-                _strCheckResult = _sqlqQuery.GetString(0)
-                Exit Do
-            Loop
+            Using _sqlCheckCmd As New Microsoft.Data.Sqlite.SqliteCommand(_sqlcCommQueryText, PublicVariables.sqlDBConnection)
+                _sqlqQuery = _sqlCheckCmd.ExecuteReader()
+                Do While _sqlqQuery.Read()
+                    ' Only the first row is needed to tell a pass from a failure.
+                    _strCheckResult = _sqlqQuery.GetString(0)
+                    Exit Do
+                Loop
+                _sqlqQuery.Close()
+            End Using
 
             ' The comparison ignores case. If no row came back, the empty result is also reported
             ' as a failure.
@@ -119,9 +126,11 @@ Module ConnectAndManage
     ''' Ends the transaction opened by ActivateBDBeginTRansaction.
     ''' </summary>
     Public Sub ExecuteBDCommitTRansactionAndCheckPoint()
+        Dim _blnCommitted As Boolean = False
         Try
             Dim _sqlCmd As New Microsoft.Data.Sqlite.SqliteCommand("COMMIT;", PublicVariables.sqlDBConnection)
             _sqlCmd.ExecuteNonQuery()
+            _blnCommitted = True
 
             ' Runs after COMMIT so the newly committed pages are copied from the WAL file into the
             ' main database, which keeps the WAL from growing. The default passive mode does not
@@ -130,6 +139,7 @@ Module ConnectAndManage
             _sqlCmdCheck.ExecuteNonQuery()
         Catch ex As Exception
             InsertErrorLog(System.Reflection.MethodBase.GetCurrentMethod.Name, "Procedure", ex)
+            If Not _blnCommitted Then Throw
         End Try
     End Sub
 
