@@ -17,12 +17,16 @@ Partial Module CreateTables
         Try
             ' Table names compare with '=' under binary collation, so only the exact spelling
             ' SchemaClass counts. The query returns at most one row.
-            dtrReader = New SqliteCommand("SELECT name FROM sqlite_master WHERE type='table' AND name='SchemaClass';", sqlDBConnection).ExecuteReader
-            While dtrReader.Read
-                If dtrReader.GetString(0) = "SchemaClass" Then
-                    blnExist = True
-                End If
-            End While
+            Using cmdExist As New SqliteCommand("SELECT name FROM sqlite_master WHERE type='table' AND name='SchemaClass';", sqlDBConnection)
+                dtrReader = cmdExist.ExecuteReader
+                Using dtrReader
+                    While dtrReader.Read
+                        If dtrReader.GetString(0) = "SchemaClass" Then
+                            blnExist = True
+                        End If
+                    End While
+                End Using
+            End Using
 
             ' Indexes are built only together with a new table, so an index added here later will
             ' not reach a database whose table already exists.
