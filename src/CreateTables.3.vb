@@ -32,6 +32,7 @@ Partial Module CreateTables
                     TableExists = True
                 End If
             End While
+            dbSchemaTables.Close()
 
             If TableExists = True Then
                 ' The transaction is opened only after the table is known to exist, so a missing
