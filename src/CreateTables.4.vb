@@ -35,6 +35,7 @@ Partial Module CreateTables
                     tableExistbool = True
                 End If
             Loop
+            sqlReader.Close()
 
             ' The list is written only when the table already exists. If the table is absent, the
             ' method returns with no insert and no log entry. Nothing here checks for rows already
