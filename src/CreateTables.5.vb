@@ -29,6 +29,8 @@ Partial Module CreateTables
                     TableAlreadyExists = True
                 End If
             End While
+            sqlLiteDataReader.Close()
+            sqlLiteDBCommand.Dispose()
             ' This method never creates KnownSPNs. When the table is absent, it inserts nothing,
             ' logs nothing and returns normally. Nothing here checks for rows already present
             ' either, so each call against an existing table inserts the full list again.
