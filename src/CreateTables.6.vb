@@ -9,7 +9,7 @@ Partial Module CreateTables
     ''' to the caller.
     ''' </summary>
     Public Sub InicializeTOSVersions()
-        Dim sqlReader As SqliteDataReader
+        Dim sqlReader As SqliteDataReader = Nothing
         ' The table counts as missing unless the query below returns its name.
         Dim bolTableExists As Boolean = False
         Try
@@ -26,6 +26,8 @@ Partial Module CreateTables
                     bolTableExists = True
                 End If
             End While
+            sqlReader.Close()
+            sqlCommand3.Dispose()
             ' Rows are inserted only when the table already exists; this method never creates it.
             ' If the table is absent, the method returns without inserting or logging anything.
             ' Each call that finds the table inserts the whole list again, since nothing here
@@ -224,7 +226,7 @@ Partial Module CreateTables
                 ' explicitly.
                 Dim sqlCommand156 As New SqliteCommand("INSERT INTO OSVersions ('OSType','OSName','OSReleaseDate','OSVersion','OSVersionNumber','OSBuildNumber','OSEndOfSupport') VALUES ('Client','Windows 10 version 22H2','2022-10-18','22H2 (19045)','22H2','19045','2025-10-14');", sqlDBConnection)
                 sqlCommand156.ExecuteNonQuery()
-                Dim sqlCommand157 As New SqliteCommand("INSERT INTO OSVersions ('OSType','OSName','OSReleaseDate','OSVersion','OSVersionNumber','OSBuildNumber','OSEndOfSupport') VALUES ('Client','Windows 11 version 22H2','2022-09-20','22H2 (22621)','22H1','22621','2024-10-14');", sqlDBConnection)
+                Dim sqlCommand157 As New SqliteCommand("INSERT INTO OSVersions ('OSType','OSName','OSReleaseDate','OSVersion','OSVersionNumber','OSBuildNumber','OSEndOfSupport') VALUES ('Client','Windows 11 version 22H2','2022-09-20','22H2 (22621)','22H2','22621','2024-10-14');", sqlDBConnection)
                 sqlCommand157.ExecuteNonQuery()
                 ' Reached only when every insert above succeeded. All rows are committed in one
                 ' step here.
@@ -236,6 +238,8 @@ Partial Module CreateTables
             ' sign that seeding failed and may go on with a partly filled table or with none of
             ' these rows.
             InsertErrorLog(MethodBase.GetCurrentMethod.Name, "Procedure", ex)
+        Finally
+            If sqlReader IsNot Nothing Then sqlReader.Close()
         End Try
     End Sub
 End Module
