@@ -17,13 +17,17 @@ Partial Module CreateTables
             ' comparison, so the table is found only if it was created with exactly this spelling
             ' and casing. sqlDBConnection must already be open. ExecuteReader on a closed
             ' connection throws, and that error only reaches the log through the Catch below.
-            sqliteReader = New Microsoft.Data.Sqlite.SqliteCommand("SELECT name FROM sqlite_master WHERE type='table' AND name='ClassAttributeRiskLevel';", sqlDBConnection).ExecuteReader
-            ' The WHERE clause already limits the result to this one name, so the loop reads at
-            ' most one row and the string check repeats the same test. An empty result leaves
-            ' tableFound False.
-            While sqliteReader.Read()
-                If sqliteReader.GetString(0) = "ClassAttributeRiskLevel" Then tableFound = True
-            End While
+            Using sqliteCommand As New Microsoft.Data.Sqlite.SqliteCommand("SELECT name FROM sqlite_master WHERE type='table' AND name='ClassAttributeRiskLevel';", sqlDBConnection)
+                sqliteReader = sqliteCommand.ExecuteReader
+                Using sqliteReader
+                    ' The WHERE clause already limits the result to this one name, so the loop reads at
+                    ' most one row and the string check repeats the same test. An empty result leaves
+                    ' tableFound False.
+                    While sqliteReader.Read()
+                        If sqliteReader.GetString(0) = "ClassAttributeRiskLevel" Then tableFound = True
+                    End While
+                End Using
+            End Using
 
             ' When the table is absent the sub writes nothing and logs nothing, and it returns
             ' exactly as it does after a successful seed.
