@@ -27,6 +27,7 @@ Partial Module CreateTables
                     blnTableCreated = True
                 End If
             Loop
+            drReader.Close()
 
             'If users appuser table exists, insert the default user.
             If CInt(blnTableCreated) = CInt(True) Then
