@@ -379,11 +379,11 @@ Module ExchangeDevicesExecutiveSummary
                     xlsxSDFile.SetCellValue(int_CurrentRow, 10, "Created")
                     xlsxSDFile.SetCellStyle(int_CurrentRow, 1, int_CurrentRow, 10, stHeaderTableCellStyle)
 
-                    ' The sort key is OS then user, joined with " - ", but the group test below
-                    ' compares the OS alone. Devices with the same OS are expected to sort next to
+                    ' The sort compares the OS first, ordinally, then the user, and the group test
+                    ' below compares the OS alone. Devices with the same OS are expected to sort next to
                     ' each other so that each OS gets exactly one heading. This sheet groups by
                     ' the full OS string, whereas the OS tally above used only its first word.
-                    lstClExchangeDeviceAttributes.Sort(Function(x, y) (x.MSExchDeviceOS & " - " & x.DeviceUserName).CompareTo(y.MSExchDeviceOS & " - " & y.DeviceUserName))
+                    lstClExchangeDeviceAttributes.Sort(Function(x, y) If(String.CompareOrdinal(x.MSExchDeviceOS, y.MSExchDeviceOS) <> 0, String.CompareOrdinal(x.MSExchDeviceOS, y.MSExchDeviceOS), String.Compare(x.DeviceUserName, y.DeviceUserName)))
                     int_CurrentRow = int_CurrentRow + 1
                     loopTotalCount = 0
                     sGroupValue = ""
