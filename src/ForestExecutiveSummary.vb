@@ -37,6 +37,8 @@ Module ForestExecutiveSummary
         Dim intDataDomainTrustsColumnIndex As Integer
         Dim intDataDomainControllerRowIndex As Integer
         Dim intDataDomainControllerColumnIndex As Integer
+        Dim intDataDomainROOTDSEHeaderEndRowIndex As Integer
+        Dim intDataDomainTrustsHeaderEndRowIndex As Integer
 
         Dim intDataBeginColumnIndex As Integer
         Dim intDataEndColumnIndex As Integer
@@ -101,6 +103,7 @@ Module ForestExecutiveSummary
             intDataDomainROOTDSERowIndex = intCurrentWorkSheetRowIndex
             intDataDomainROOTDSEColumnIndex = intCurrentWorkSheetColumnIndex
             intCurrentWorkSheetRowIndex = SetDomainROOTDSERowHeadersInWorkSheet(xlsxSDFile, intDataDomainROOTDSERowIndex, intDataDomainROOTDSEColumnIndex)
+            intDataDomainROOTDSEHeaderEndRowIndex = intCurrentWorkSheetRowIndex
             intCurrentWorkSheetRowIndex += 2
 
             ' *********************************
@@ -119,6 +122,7 @@ Module ForestExecutiveSummary
             intDataDomainTrustsRowIndex = intCurrentWorkSheetRowIndex
             intDataDomainTrustsColumnIndex = intCurrentWorkSheetColumnIndex
             intCurrentWorkSheetRowIndex = SetDomainTrustsRowHeadersInWorkSheet(xlsxSDFile, intDataDomainTrustsRowIndex, intDataDomainTrustsColumnIndex)
+            intDataDomainTrustsHeaderEndRowIndex = intCurrentWorkSheetRowIndex
             intCurrentWorkSheetRowIndex += 2
 
             ' *********************************
@@ -212,6 +216,8 @@ Module ForestExecutiveSummary
                                                                                        intDataDomainROOTDSERowIndex,
                                                                                        intDataDomainROOTDSEColumnIndex)
                         intDataDomainROOTDSEColumnIndex += 1
+                    Else
+                        intCurrentWorkSheetRowIndex = intDataDomainROOTDSEHeaderEndRowIndex
                     End If
 
                     ' Set Variable
@@ -293,6 +299,9 @@ Module ForestExecutiveSummary
                         intDataDomainTrustsColumnIndex += 1
 
                     Next
+                    If colDomainTrustInformation.Count = 0 Then
+                        intCurrentWorkSheetRowIndex = intDataDomainTrustsHeaderEndRowIndex
+                    End If
 
                     ' ***************************************
                     ' Get Domain Controllers
@@ -323,9 +332,8 @@ Module ForestExecutiveSummary
                     ' Example: a domain starting at column 2 with one domain column, one RootDSE
                     ' column, three policy columns, two trusts and four domain controllers leaves
                     ' the counters at 3, 3, 5, 4 and 6, so the next domain starts at column 6.
-                    ' intDataBeginColumnIndex holds the start of the block just written. After the
-                    ' loop it is the first column of the last domain, and the merge pass begins
-                    ' there.
+                    ' intDataBeginColumnIndex holds the start of the block just written. The merge
+                    ' pass later starts again from the first data column.
                     If intDataDomainColumnIndex > intCurrentWorkSheetColumnIndex Then
                         intCurrentWorkSheetColumnIndex = intDataDomainColumnIndex
                     End If
@@ -369,6 +377,7 @@ Module ForestExecutiveSummary
 
             ' ***************************************
             ' Merge Worksheet Cells, if there is data
+            intDataBeginColumnIndex = intInitialColumnIndex + 1
             intDataBeginRowIndex = 4
             ' Merging covers the rows from 4 through the row returned by the last data write.
             intDataEndRowIndex = intCurrentWorkSheetRowIndex
@@ -404,7 +413,7 @@ Module ForestExecutiveSummary
             intDataEndColumnIndex = intCurrentWorkSheetColumnIndex - 1
             intColumnIndex = intDataBeginColumnIndex
             intDataBeginRowIndex = 4
-            intDataEndRowIndex = intCurrentWorkSheetRowIndex - 1
+            intDataEndRowIndex = intCurrentWorkSheetRowIndex
             intRowIndex = intDataBeginRowIndex
             intEvenRowCounter = 0
 
@@ -1703,7 +1712,8 @@ Module ForestExecutiveSummary
     ''' <summary> Get Forest information </summary>
     ''' <remarks></remarks>
     Function GetForestInformation() As ClassForestInformation
-        Dim Get_Forest_DataReader As SqliteDataReader
+        Dim Get_Forest_DataReader As SqliteDataReader = Nothing
+        Dim Forest_SQLCommand As SqliteCommand = Nothing
         Dim Return_Forest_Class As ClassForestInformation = New ClassForestInformation
         Try
             'Get Forest Data 
@@ -1716,7 +1726,7 @@ Module ForestExecutiveSummary
             Forest_RunSQL_Command &= "INNER JOIN Forest F ON (F.IDInventory = I.IDInventory) "
             Forest_RunSQL_Command &= "WHERE I.IDInventory = @IDInventory ;"
 
-            Dim Forest_SQLCommand As SqliteCommand = New SqliteCommand(Forest_RunSQL_Command, sqlDBConnection)
+            Forest_SQLCommand = New SqliteCommand(Forest_RunSQL_Command, sqlDBConnection)
             Forest_SQLCommand.Parameters.AddWithValue("@IDInventory", lngIDInventory)
             Get_Forest_DataReader = Forest_SQLCommand.ExecuteReader()
 
@@ -1748,6 +1758,9 @@ Module ForestExecutiveSummary
 
         Catch ex As Exception
             InsertErrorLog(System.Reflection.MethodBase.GetCurrentMethod().Name, "Function", ex)
+        Finally
+            If Get_Forest_DataReader IsNot Nothing Then Get_Forest_DataReader.Dispose()
+            If Forest_SQLCommand IsNot Nothing Then Forest_SQLCommand.Dispose()
         End Try
         'Return Forest Data 
         Return Return_Forest_Class
@@ -1942,7 +1955,7 @@ Module ForestExecutiveSummary
                 ' when SetDomainROOTDSEDataInWorkSheet tests their Length.
                 Return_Domain_Class.ForestFunctionality = If(StringIsEmpty(Return_Domain_Class.ForestFunctionality), "", SplitStringValues(Return_Domain_Class.ForestFunctionality))
                 Return_Domain_Class.DomainFunctionality = If(StringIsEmpty(Return_Domain_Class.DomainFunctionality), "", SplitStringValues(Return_Domain_Class.DomainFunctionality))
-                Return_Domain_Class.DomainControllerFunctionality = If(StringIsEmpty(Return_Domain_Class.DomainControllerFunctionality), "", SplitStringValues(Return_Domain_Class.DomainControllerFunctionality))
+                Return_Domain_Class.DomainControllerFunctionalityLevel = If(StringIsEmpty(Return_Domain_Class.DomainControllerFunctionalityLevel), "", SplitStringValues(Return_Domain_Class.DomainControllerFunctionalityLevel))
                 Return_Domain_Class.NamingContexts = If(StringIsEmpty(Return_Domain_Class.NamingContexts), "", SplitStringValues(Return_Domain_Class.NamingContexts))
                 Return_Domain_Class.RootDomainNamingContext = If(StringIsEmpty(Return_Domain_Class.RootDomainNamingContext), "", SplitStringValues(Return_Domain_Class.RootDomainNamingContext))
                 Return_Domain_Class.DefaultNamingContext = If(StringIsEmpty(Return_Domain_Class.DefaultNamingContext), "", SplitStringValues(Return_Domain_Class.DefaultNamingContext))
@@ -2290,7 +2303,7 @@ Module ForestExecutiveSummary
 
                         Case "TRUSTPARTNER"
                             ' The DNS name of the trusted domain or forest
-                            Return_Domain_Class.TrustPartner = If(StringIsEmpty(Return_Domain_Class.TrustPartner), Get_Domain_Trust_DataReader.GetString(2), ";" & Get_Domain_Trust_DataReader.GetString(2))
+                            Return_Domain_Class.TrustPartner = If(StringIsEmpty(Return_Domain_Class.TrustPartner), Get_Domain_Trust_DataReader.GetString(2), Return_Domain_Class.TrustPartner & ";" & Get_Domain_Trust_DataReader.GetString(2))
 
                         Case "TRUSTTYPE"
                             ' Defines the trust partner type
