@@ -185,8 +185,8 @@ Public Class FrmUserAuthentication
     Private Function GetUserData(strUserName As String) As PublicVariables.ClassAppUser
         Dim clLocalAppUser As New PublicVariables.ClassAppUser
         Dim strSQL As String = ""
-        Dim sqlCommander As SqliteCommand
-        Dim sqlDataReader As SqliteDataReader
+        Dim sqlCommander As SqliteCommand = Nothing
+        Dim sqlDataReader As SqliteDataReader = Nothing
         Try
             strSQL = "SELECT IDAppUser,AppUserName,AppUserPassword,AppUserFirstName,AppUserlastName,AppUserEmail,AppUserIsAdmin,AppUserEnabled,AppUserRegistrationDate "
 
@@ -211,9 +211,13 @@ Public Class FrmUserAuthentication
                 clLocalAppUser.AppUserRegistrationDate = If(IsDate(sqlDataReader.GetString(8)), Convert.ToDateTime(sqlDataReader.GetString(8)), Now)
                 clLocalAppUser.AppUserLoggedIn = False
             End While
+            sqlDataReader.Close()
             sqlDataReader = Nothing
         Catch ex As Exception
             InsertRecords.InsertErrorLog(System.Reflection.MethodBase.GetCurrentMethod().Name, "Function", ex)
+        Finally
+            If sqlDataReader IsNot Nothing Then sqlDataReader.Close()
+            If sqlCommander IsNot Nothing Then sqlCommander.Dispose()
         End Try
         Return clLocalAppUser
     End Function
@@ -238,6 +242,7 @@ Public Class FrmUserAuthentication
 
         Catch ex As Exception
             InsertRecords.InsertErrorLog(System.Reflection.MethodBase.GetCurrentMethod().Name, "Procedure", ex)
+            Throw
         End Try
     End Sub
 
