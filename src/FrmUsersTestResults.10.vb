@@ -185,169 +185,169 @@ Partial Public Class FrmUsersTestResults
             strSQL += "ORDER BY UPPER(O.Name);"
 
             ' sqlDBConnection must already be open; this method neither opens nor closes it.
-            Dim command As New SqliteCommand(strSQL, sqlDBConnection)
-            Dim reader As SqliteDataReader = command.ExecuteReader()
+            Using command As New SqliteCommand(strSQL, sqlDBConnection), reader As SqliteDataReader = command.ExecuteReader()
 
-            While reader.Read
-                ' Every index is the position of a column in the SELECT above: 0 IDAdObject, 1
-                ' ObjectGUID, then the attributes in listed order up to 69 OBJECTCLASS. Adding or
-                ' removing a column shifts all later indexes. The UAC_ columns 38 to 58 must hold
-                ' integer text for every user. An empty value makes Convert.ToInt32 throw, which
-                ' ends the loop and returns only the users read so far.
-                Dim objItem As New ClassUserAttributes With {
-                    .IDAdObject = reader.GetInt32(0),
-                    .ObjectGUID = reader.GetString(1),
-                    .ACCOUNTEXPIRES = reader.GetString(2),
-                    .ALTRECIPIENT = reader.GetString(5),
-                    .ALTRECIPIENTBL = reader.GetString(6),
-                    .CN = reader.GetString(9),
-                    .DESCRIPTION = reader.GetString(10),
-                    .DISPLAYNAME = reader.GetString(11),
-                    .DISTINGUISHEDNAME = reader.GetString(12),
-                    .HOMEMDB = reader.GetString(13),
-                    .ISCRITICALSYSTEMOBJECT = reader.GetString(14),
-                    .LASTLOGON = reader.GetString(15),
-                    .LASTLOGONTIMESTAMP = reader.GetString(16),
-                    .LOCKOUTTIME = reader.GetString(17),
-                    .LOGONCOUNT = Convert.ToInt32(reader.GetDouble(18)),
-                    .LOGONHOURS = reader.GetString(19),
-                    .MAIL = reader.GetString(20),
-                    .MAILNICKNAME = reader.GetString(21),
-                    .MANAGEDOBJECTS = reader.GetString(22),
-                    .NAME = reader.GetString(23),
-                    .OBJECTSID = reader.GetString(24),
-                    .PASSWORDEXPIRATIONDATE = reader.GetString(25),
-                    .PATH = reader.GetString(26),
-                    .PRIMARYGROUPID = reader.GetString(27),
-                    .PROTOCOLSETTINGS = reader.GetString(28),
-                    .PUBLICDELEGATES = reader.GetString(29),
-                    .PUBLICDELEGATESBL = reader.GetString(30),
-                    .PWDLASTSET = reader.GetString(31),
-                    .SAMACCOUNTNAME = reader.GetString(32),
-                    .SAMACCOUNTTYPE = reader.GetString(33),
-                    .SERVICEPRINCIPALNAME = reader.GetString(34),
-                    .SHOWINADVANCEDVIEWONLY = reader.GetString(35),
-                    .SIDHISTORY = reader.GetString(36),
-                    .UAC_02_ACCOUNTDISABLE = Convert.ToInt32(reader.GetString(38)),
-                    .UAC_04_HOMEDIR_REQUIRED = Convert.ToInt32(reader.GetString(39)),
-                    .UAC_05_LOCKOUT = Convert.ToInt32(reader.GetString(40)),
-                    .UAC_06_PASSWD_NOTREQD = Convert.ToInt32(reader.GetString(41)),
-                    .UAC_07_PASSWD_CANT_CHANGE = Convert.ToInt32(reader.GetString(42)),
-                    .UAC_08_ENCRYPTED_TEXT_PWD_ALLOWED = Convert.ToInt32(reader.GetString(43)),
-                    .UAC_10_NORMAL_ACCOUNT = Convert.ToInt32(reader.GetString(44)),
-                    .UAC_12_INTERDOMAIN_TRUST_ACCOUNT = Convert.ToInt32(reader.GetString(45)),
-                    .UAC_13_WORKSTATION_TRUST_ACCOUNT = Convert.ToInt32(reader.GetString(46)),
-                    .UAC_14_SERVER_TRUST_ACCOUNT = Convert.ToInt32(reader.GetString(47)),
-                    .UAC_17_DONT_EXPIRE_PASSWORD = Convert.ToInt32(reader.GetString(48)),
-                    .UAC_18_MNS_LOGON_ACCOUNT = Convert.ToInt32(reader.GetString(49)),
-                    .UAC_19_SMARTCARD_REQUIRED = Convert.ToInt32(reader.GetString(50)),
-                    .UAC_20_TRUSTED_FOR_DELEGATION = Convert.ToInt32(reader.GetString(51)),
-                    .UAC_21_NOT_DELEGATED = Convert.ToInt32(reader.GetString(52)),
-                    .UAC_22_USE_DES_KEY_ONLY = Convert.ToInt32(reader.GetString(53)),
-                    .UAC_23_DONT_REQ_PREAUTH = Convert.ToInt32(reader.GetString(54)),
-                    .UAC_24_PASSWORD_EXPIRED = Convert.ToInt32(reader.GetString(55)),
-                    .UAC_25_TRUSTED_TO_AUTH_FOR_DELEGATION = Convert.ToInt32(reader.GetString(56)),
-                    .UAC_26_NO_AUTH_DATA_REQUIRED = Convert.ToInt32(reader.GetString(57)),
-                    .UAC_27_PARTIAL_SECRETS_ACCOUNT = Convert.ToInt32(reader.GetString(58)),
-                    .USERPRINCIPALNAME = reader.GetString(63),
-                    .WHENCHANGED = reader.GetString(64),
-                    .WHENCREATED = reader.GetString(65),
-                    .WWWHOMEPAGE = reader.GetString(66),
-                    .OBJECTCATEGORY = reader.GetString(68),
-                    .OBJECTCLASS = reader.GetString(69)
-                }
+                While reader.Read
+                    ' Every index is the position of a column in the SELECT above: 0 IDAdObject, 1
+                    ' ObjectGUID, then the attributes in listed order up to 69 OBJECTCLASS. Adding or
+                    ' removing a column shifts all later indexes. The UAC_ columns 38 to 58 must hold
+                    ' integer text for every user. An empty value makes Convert.ToInt32 throw, which
+                    ' ends the loop and returns only the users read so far.
+                    Dim objItem As New ClassUserAttributes With {
+                        .IDAdObject = reader.GetInt32(0),
+                        .ObjectGUID = reader.GetString(1),
+                        .ACCOUNTEXPIRES = reader.GetString(2),
+                        .ALTRECIPIENT = reader.GetString(5),
+                        .ALTRECIPIENTBL = reader.GetString(6),
+                        .CN = reader.GetString(9),
+                        .DESCRIPTION = reader.GetString(10),
+                        .DISPLAYNAME = reader.GetString(11),
+                        .DISTINGUISHEDNAME = reader.GetString(12),
+                        .HOMEMDB = reader.GetString(13),
+                        .ISCRITICALSYSTEMOBJECT = reader.GetString(14),
+                        .LASTLOGON = reader.GetString(15),
+                        .LASTLOGONTIMESTAMP = reader.GetString(16),
+                        .LOCKOUTTIME = reader.GetString(17),
+                        .LOGONCOUNT = Convert.ToInt32(reader.GetDouble(18)),
+                        .LOGONHOURS = reader.GetString(19),
+                        .MAIL = reader.GetString(20),
+                        .MAILNICKNAME = reader.GetString(21),
+                        .MANAGEDOBJECTS = reader.GetString(22),
+                        .NAME = reader.GetString(23),
+                        .OBJECTSID = reader.GetString(24),
+                        .PASSWORDEXPIRATIONDATE = reader.GetString(25),
+                        .PATH = reader.GetString(26),
+                        .PRIMARYGROUPID = reader.GetString(27),
+                        .PROTOCOLSETTINGS = reader.GetString(28),
+                        .PUBLICDELEGATES = reader.GetString(29),
+                        .PUBLICDELEGATESBL = reader.GetString(30),
+                        .PWDLASTSET = reader.GetString(31),
+                        .SAMACCOUNTNAME = reader.GetString(32),
+                        .SAMACCOUNTTYPE = reader.GetString(33),
+                        .SERVICEPRINCIPALNAME = reader.GetString(34),
+                        .SHOWINADVANCEDVIEWONLY = reader.GetString(35),
+                        .SIDHISTORY = reader.GetString(36),
+                        .UAC_02_ACCOUNTDISABLE = Convert.ToInt32(reader.GetString(38)),
+                        .UAC_04_HOMEDIR_REQUIRED = Convert.ToInt32(reader.GetString(39)),
+                        .UAC_05_LOCKOUT = Convert.ToInt32(reader.GetString(40)),
+                        .UAC_06_PASSWD_NOTREQD = Convert.ToInt32(reader.GetString(41)),
+                        .UAC_07_PASSWD_CANT_CHANGE = Convert.ToInt32(reader.GetString(42)),
+                        .UAC_08_ENCRYPTED_TEXT_PWD_ALLOWED = Convert.ToInt32(reader.GetString(43)),
+                        .UAC_10_NORMAL_ACCOUNT = Convert.ToInt32(reader.GetString(44)),
+                        .UAC_12_INTERDOMAIN_TRUST_ACCOUNT = Convert.ToInt32(reader.GetString(45)),
+                        .UAC_13_WORKSTATION_TRUST_ACCOUNT = Convert.ToInt32(reader.GetString(46)),
+                        .UAC_14_SERVER_TRUST_ACCOUNT = Convert.ToInt32(reader.GetString(47)),
+                        .UAC_17_DONT_EXPIRE_PASSWORD = Convert.ToInt32(reader.GetString(48)),
+                        .UAC_18_MNS_LOGON_ACCOUNT = Convert.ToInt32(reader.GetString(49)),
+                        .UAC_19_SMARTCARD_REQUIRED = Convert.ToInt32(reader.GetString(50)),
+                        .UAC_20_TRUSTED_FOR_DELEGATION = Convert.ToInt32(reader.GetString(51)),
+                        .UAC_21_NOT_DELEGATED = Convert.ToInt32(reader.GetString(52)),
+                        .UAC_22_USE_DES_KEY_ONLY = Convert.ToInt32(reader.GetString(53)),
+                        .UAC_23_DONT_REQ_PREAUTH = Convert.ToInt32(reader.GetString(54)),
+                        .UAC_24_PASSWORD_EXPIRED = Convert.ToInt32(reader.GetString(55)),
+                        .UAC_25_TRUSTED_TO_AUTH_FOR_DELEGATION = Convert.ToInt32(reader.GetString(56)),
+                        .UAC_26_NO_AUTH_DATA_REQUIRED = Convert.ToInt32(reader.GetString(57)),
+                        .UAC_27_PARTIAL_SECRETS_ACCOUNT = Convert.ToInt32(reader.GetString(58)),
+                        .USERPRINCIPALNAME = reader.GetString(63),
+                        .WHENCHANGED = reader.GetString(64),
+                        .WHENCREATED = reader.GetString(65),
+                        .WWWHOMEPAGE = reader.GetString(66),
+                        .OBJECTCATEGORY = reader.GetString(68),
+                        .OBJECTCLASS = reader.GetString(69)
+                    }
 
-                ' Only TRUE, in any case (the inventory stores True or False), after trimming, sets
-                ' the flag. Any other text, including an empty value, gives False.
-                Dim strAccountLocked As String = reader.GetString(3).Trim
-                If strAccountLocked.ToUpper = "TRUE" Then
-                    objItem.ACCOUNTLOCKED = True
-                Else
-                    objItem.ACCOUNTLOCKED = False
-                End If
+                    ' Only TRUE, in any case (the inventory stores True or False), after trimming, sets
+                    ' the flag. Any other text, including an empty value, gives False.
+                    Dim strAccountLocked As String = reader.GetString(3).Trim
+                    If strAccountLocked.ToUpper = "TRUE" Then
+                        objItem.ACCOUNTLOCKED = True
+                    Else
+                        objItem.ACCOUNTLOCKED = False
+                    End If
 
-                Dim strADMINCOUNT As String = reader.GetString(4).Trim
+                    Dim strADMINCOUNT As String = reader.GetString(4).Trim
 
-                ' Any value other than 1, including a missing one, is recorded as 0.
-                If strADMINCOUNT = "1" Then
-                    objItem.ADMINCOUNT = 1
-                Else
-                    objItem.ADMINCOUNT = 0
-                End If
+                    ' Any value other than 1, including a missing one, is recorded as 0.
+                    If strADMINCOUNT = "1" Then
+                        objItem.ADMINCOUNT = 1
+                    Else
+                        objItem.ADMINCOUNT = 0
+                    End If
 
-                'BADPASSWORDTIME
-                Dim dtBADPASSWORDDATETIME As String = reader.GetString(7)
-                ' A blank or missing time is stored as "0", so the field is never empty. A
-                ' non-blank value is kept as read, without trimming.
-                If dtBADPASSWORDDATETIME.Trim.Length > 0 Then
-                    objItem.BADPASSWORDTIME = dtBADPASSWORDDATETIME
-                Else
-                    objItem.BADPASSWORDTIME = "0"
-                End If
+                    'BADPASSWORDTIME
+                    Dim dtBADPASSWORDDATETIME As String = reader.GetString(7)
+                    ' A blank or missing time is stored as "0", so the field is never empty. A
+                    ' non-blank value is kept as read, without trimming.
+                    If dtBADPASSWORDDATETIME.Trim.Length > 0 Then
+                        objItem.BADPASSWORDTIME = dtBADPASSWORDDATETIME
+                    Else
+                        objItem.BADPASSWORDTIME = "0"
+                    End If
 
-                'bADPwdCount
-                Dim numBadPWD As Integer = Convert.ToInt32(reader.GetDouble(8))
-                ' Convert.ToInt32(Double) rounds to the nearest integer. The sum is whole when the
-                ' stored counts are whole, so 2.0 becomes 2.
-                objItem.BADPWDCOUNT = numBadPWD
+                    'bADPwdCount
+                    Dim numBadPWD As Integer = Convert.ToInt32(reader.GetDouble(8))
+                    ' Convert.ToInt32(Double) rounds to the nearest integer. The sum is whole when the
+                    ' stored counts are whole, so 2.0 becomes 2.
+                    objItem.BADPWDCOUNT = numBadPWD
 
-                'PhotoThumbnail
-                Dim strPhoto As String = reader.GetString(37)
-                ' Only whether a photo exists is kept; its content is not copied into the record.
-                If strPhoto.Trim.Length > 0 Then
-                    objItem.THUMBNAILPHOTO = True
-                Else
-                    objItem.THUMBNAILPHOTO = False
-                End If
+                    'PhotoThumbnail
+                    Dim strPhoto As String = reader.GetString(37)
+                    ' Only whether a photo exists is kept; its content is not copied into the record.
+                    If strPhoto.Trim.Length > 0 Then
+                        objItem.THUMBNAILPHOTO = True
+                    Else
+                        objItem.THUMBNAILPHOTO = False
+                    End If
 
-                'USERACCOUNTCONTROL
-                Dim numUSERACCOUNTCONTROL As String = reader.GetString(59)
-                ' Empty text and the literal text NULL both become 0. Any other value must parse
-                ' as an Int32, or the exception ends the loop.
-                If numUSERACCOUNTCONTROL.Trim.Length > 0 And numUSERACCOUNTCONTROL <> "NULL" Then
-                    objItem.USERACCOUNTCONTROL = Convert.ToInt32(numUSERACCOUNTCONTROL)
-                Else
-                    objItem.USERACCOUNTCONTROL = 0
-                End If
+                    'USERACCOUNTCONTROL
+                    Dim numUSERACCOUNTCONTROL As String = reader.GetString(59)
+                    ' Empty text and the literal text NULL both become 0. Any other value must parse
+                    ' as an Int32, or the exception ends the loop.
+                    If numUSERACCOUNTCONTROL.Trim.Length > 0 And numUSERACCOUNTCONTROL <> "NULL" Then
+                        objItem.USERACCOUNTCONTROL = Convert.ToInt32(numUSERACCOUNTCONTROL)
+                    Else
+                        objItem.USERACCOUNTCONTROL = 0
+                    End If
 
-                'USERCANCHANGEPASSWORD
-                Dim strUSERCANCHANGEPASSWORD As String = reader.GetString(60)
-                ' Defaults to True. Only an explicit FALSE, in any case, clears it, so a missing
-                ' attribute reads as the user being able to change the password.
-                If strUSERCANCHANGEPASSWORD.Trim.ToUpper = "FALSE" Then
-                    objItem.USERCANCHANGEPASSWORD = False
-                Else
-                    objItem.USERCANCHANGEPASSWORD = True
-                End If
+                    'USERCANCHANGEPASSWORD
+                    Dim strUSERCANCHANGEPASSWORD As String = reader.GetString(60)
+                    ' Defaults to True. Only an explicit FALSE, in any case, clears it, so a missing
+                    ' attribute reads as the user being able to change the password.
+                    If strUSERCANCHANGEPASSWORD.Trim.ToUpper = "FALSE" Then
+                        objItem.USERCANCHANGEPASSWORD = False
+                    Else
+                        objItem.USERCANCHANGEPASSWORD = True
+                    End If
 
-                'USERCERTIFICATE
-                Dim strUSERCERTIFICATE As String = reader.GetString(61)
-                ' Only the presence of a certificate is recorded.
-                If strUSERCERTIFICATE.Trim.Length > 0 Then
-                    objItem.USERCERTIFICATE = True
-                Else
-                    objItem.USERCERTIFICATE = False
-                End If
+                    'USERCERTIFICATE
+                    Dim strUSERCERTIFICATE As String = reader.GetString(61)
+                    ' Only the presence of a certificate is recorded.
+                    If strUSERCERTIFICATE.Trim.Length > 0 Then
+                        objItem.USERCERTIFICATE = True
+                    Else
+                        objItem.USERCERTIFICATE = False
+                    End If
 
-                'USERPARAMETERS
-                Dim strUSERPARAMETERS As String = reader.GetString(62)
-                ' Only the presence of user parameters is recorded.
-                If strUSERPARAMETERS.Trim.Length > 0 Then
-                    objItem.USERPARAMETERS = True
-                Else
-                    objItem.USERPARAMETERS = False
-                End If
+                    'USERPARAMETERS
+                    Dim strUSERPARAMETERS As String = reader.GetString(62)
+                    ' Only the presence of user parameters is recorded.
+                    If strUSERPARAMETERS.Trim.Length > 0 Then
+                        objItem.USERPARAMETERS = True
+                    Else
+                        objItem.USERPARAMETERS = False
+                    End If
 
-                Dim strMSNPALLOWDIALIN As String = reader.GetString(67)
-                ' Only TRUE, in any case, allows dial-in; missing or any other value gives False.
-                If strMSNPALLOWDIALIN.Trim.ToUpper = "TRUE" Then
-                    objItem.MSNPALLOWDIALIN = True
-                Else
-                    objItem.MSNPALLOWDIALIN = False
-                End If
+                    Dim strMSNPALLOWDIALIN As String = reader.GetString(67)
+                    ' Only TRUE, in any case, allows dial-in; missing or any other value gives False.
+                    If strMSNPALLOWDIALIN.Trim.ToUpper = "TRUE" Then
+                        objItem.MSNPALLOWDIALIN = True
+                    Else
+                        objItem.MSNPALLOWDIALIN = False
+                    End If
 
-                TmpList.Add(objItem)
-            End While
+                    TmpList.Add(objItem)
+                End While
+            End Using
 
         Catch ex As Exception
             ' Errors are logged and not rethrown, so callers receive whatever list was filled
