@@ -56,6 +56,7 @@ Partial Public Class FrmUsersTestResults
             ' An empty inventory stops the load here, before the tree or details list is filled.
             If lstClUserAttributes.Count = 0 Then
                 MessageBox.Show(Me, "Can't show results." & vbCr & vbCr & "The Active Directory inventory is empty!")
+                FrmMain.EnableAllButtons()
                 Exit Sub
             End If
 
@@ -69,8 +70,8 @@ Partial Public Class FrmUsersTestResults
             Call InsertErrorLog(MethodBase.GetCurrentMethod.Name, "Procedure", ex)
         End Try
 
-        ' This sits after the Try, so it also runs when loading throws. The Exit Sub above returns
-        ' before reaching it.
+        ' This sits after the Try, so it also runs when loading throws. The Exit Sub above enables
+        ' the buttons itself, as it returns before reaching this.
         FrmMain.EnableAllButtons()
 
     End Sub
