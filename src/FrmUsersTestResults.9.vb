@@ -178,7 +178,7 @@ Partial Public Class FrmUsersTestResults
                     End If
                 Case "Number of Attempts"
                     LviDetail.SubItems.Add(ClUserAttributes.BADPWDCOUNT)
-                    dblSecondAdiccionalSubItemtWidth = GetListViewColumnWidth("Consolas", 11, ClUserAttributes.BADPWDCOUNT)
+                    dblFirstAdiccionalSubItemtWidth = GetListViewColumnWidth("Consolas", 11, ClUserAttributes.BADPWDCOUNT)
                 Case "Created"
                     If strExceptionTestResult.Length > 0 Then
                         LviDetail.SubItems.Add(strExceptionTestResult)
@@ -203,7 +203,7 @@ Partial Public Class FrmUsersTestResults
                     dblSecondAdiccionalSubItemtWidth = GetListViewColumnWidth("Consolas", 11, ClUserAttributes.BADPWDCOUNT)
                 Case "Last Attempt"
                     LviDetail.SubItems.Add(ClUserAttributes.BADPASSWORDTIME)
-                    dblFirstAdiccionalSubItemtWidth = GetListViewColumnWidth("Consolas", 11, ClUserAttributes.BADPASSWORDTIME)
+                    dblSecondAdiccionalSubItemtWidth = GetListViewColumnWidth("Consolas", 11, ClUserAttributes.BADPASSWORDTIME)
             End Select
             LviDetail.SubItems.Add(ClUserAttributes.Description)
             Dim dblDescriptionSubItemtWidth As Double = GetListViewColumnWidth("Consolas", 11, ClUserAttributes.Description)
@@ -393,6 +393,7 @@ Partial Public Class FrmUsersTestResults
             frmUserInformation.BringToFront()
             ' The details window is modal, so this handler returns only after it is closed.
             frmUserInformation.ShowDialog()
+            frmUserInformation.Dispose()
         Catch ex As Exception
             InsertErrorLog(MethodBase.GetCurrentMethod.Name, "Procedure", ex)
         End Try
@@ -404,6 +405,7 @@ Partial Public Class FrmUsersTestResults
                 Dim frmUserInformation As New frmUserInformation With {.TopLevel = True, .FormBorderStyle = FormBorderStyle.Sizable}
                 frmUserInformation.BringToFront()
                 frmUserInformation.ShowDialog()
+                frmUserInformation.Dispose()
                 ' These stop the Enter key from being passed on to the ListView after the details
                 ' form closes.
                 e.Handled = True
