@@ -239,9 +239,9 @@ Module InformationExportModule
             intCellRow = 4
 
             xlsxSDFile.SetCellValue(intCellRow, 1, "AD Objects")
-            xlsxSDFile.SetColumnWidth(intCellRow, GetColumnWidth("Consolas", 11, "AD Objects", True))
+            xlsxSDFile.SetColumnWidth(1, GetColumnWidth("Consolas", 11, "AD Objects", True))
             xlsxSDFile.SetCellValue(intCellRow, 2, "Number")
-            xlsxSDFile.SetColumnWidth(intCellRow, GetColumnWidth("Consolas", 11, "Number", True))
+            xlsxSDFile.SetColumnWidth(2, GetColumnWidth("Consolas", 11, "Number", True))
             xlsxSDFile.SetCellStyle(intCellRow, 1, intCellRow, 2, stHeaderRowCellStyle)
             intCellRow += 1
 
@@ -412,10 +412,10 @@ Module InformationExportModule
                             End If
                         Next
 
-                        ' Control characters 0x00-0x08 and 0x0E-0x1F are replaced by "." because
+                        ' Control characters 0x00-0x08, 0x0B, 0x0C and 0x0E-0x1F are replaced by "." because
                         ' XML 1.0 does not allow them in text, and cell values are written as XML.
-                        ' 0x09-0x0D are left as they are.
-                        lstADObjFormatted(intNum) = Regex.Replace(strADObj(2), "[\x00-\x08\x0E-\x1F]", ".")
+                        ' 0x09, 0x0A and 0x0D are left as they are.
+                        lstADObjFormatted(intNum) = Regex.Replace(strADObj(2), "[\x00-\x08\x0B\x0C\x0E-\x1F]", ".")
                     Next
 
                     ' The last object is added after the loop, since the id-change test only
@@ -864,6 +864,7 @@ Module InformationExportModule
             Dim slpADSecurityAssessmentAndAuditLogo As SLPicture
             Dim memStr As MemoryStream = New MemoryStream
             bmpADSecurityAssessmentAndAuditLogo.Save(memStr, System.Drawing.Imaging.ImageFormat.Png)
+            bmpADSecurityAssessmentAndAuditLogo.Dispose()
             ' MemoryStream.ToArray still returns the bytes after Close.
             memStr.Close()
             Dim byteADSecurityAssessmentAndAuditLogo As Byte() = memStr.ToArray
