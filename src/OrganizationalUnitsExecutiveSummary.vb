@@ -379,11 +379,11 @@ Module OrganizationalUnitsExecutiveSummary
                             If lngLastOUIndextFound >= 0 Then
                                 clOrganizationalUnitsMembers = lstClOrganizationalUnitsMembers(lngLastOUIndextFound)
 
-                                strOUName = clOrganizationalUnitsAttributes.Name
+                                strOUName = clOrganizationalUnitsAttributes.DistinguishedName
 
-                                ' Rows are grouped by comparing OU names, not GUIDs, so two
-                                ' consecutive OUs with the same Name would share one heading and
-                                ' one group. intCounter is not reset per OU, so the # column
+                                ' Rows are grouped by comparing OU distinguished names, so two
+                                ' consecutive OUs with the same Name still get their own heading
+                                ' and group. intCounter is not reset per OU, so the # column
                                 ' numbers members across the whole sheet, and heading rows get no
                                 ' number.
                                 If (strOUName = strPreviousOUName) Then
