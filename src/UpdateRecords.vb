@@ -17,22 +17,25 @@ Module UpdateRecords
             ' Both sides are upper-cased, so names differing only in case count as the same row.
             _sqlcCommQueryText = _sqlcCommQueryText & "WHERE UPPER(AttributeName) = @AttributeName; "
 
-            Dim _selectCmd As New Microsoft.Data.Sqlite.SqliteCommand(_sqlcCommQueryText, PublicVariables.sqlDBConnection)
-            _selectCmd.Parameters.AddWithValue("@AttributeName", lstParamObjectAttibuteSyntax(0).ToUpper)
-            _sqlqQuery = _selectCmd.ExecuteReader()
-            ' A row with attributeSyntax still NULL is treated as incomplete and gets updated. If
-            ' any matching row already has attributeSyntax, nothing is written at all.
-            If _sqlqQuery.HasRows Then
-                _actionToDO = "UpdateRecord"
-                Do While _sqlqQuery.Read()
-                    If Not _sqlqQuery.IsDBNull(0) Then
-                        _actionToDO = "DoNothing"
+            Using _selectCmd As New Microsoft.Data.Sqlite.SqliteCommand(_sqlcCommQueryText, PublicVariables.sqlDBConnection)
+                _selectCmd.Parameters.AddWithValue("@AttributeName", lstParamObjectAttibuteSyntax(0).ToUpper)
+                _sqlqQuery = _selectCmd.ExecuteReader()
+                Using _sqlqQuery
+                    ' A row with attributeSyntax still NULL is treated as incomplete and gets updated. If
+                    ' any matching row already has attributeSyntax, nothing is written at all.
+                    If _sqlqQuery.HasRows Then
+                        _actionToDO = "UpdateRecord"
+                        Do While _sqlqQuery.Read()
+                            If Not _sqlqQuery.IsDBNull(0) Then
+                                _actionToDO = "DoNothing"
+                            End If
+                        Loop
+                    Else
+                        ' A name not found in any case form gets a new row.
+                        _actionToDO = "InsertRecord"
                     End If
-                Loop
-            Else
-                ' A name not found in any case form gets a new row.
-                _actionToDO = "InsertRecord"
-            End If
+                End Using
+            End Using
 
             'Create Insert Record Action
             If _actionToDO = "InsertRecord" Then
