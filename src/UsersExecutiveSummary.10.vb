@@ -41,8 +41,8 @@ Partial Module UsersExecutiveSummary
             .UserAccountFailedLogOnAttempt_Enabled_ReportLink = "",
             .lstUserAccountFailedLogOnAttempt_Enabled = New List(Of ClassUserAttributes),
             .UserAccountFailedLogOnAttempt_Disabled = 0,
-            .UserAccountFailedLogOnAttempt_Disabled_Risk = clRiskLevelAndDescription.TestRiskLevel_Enabled,
-            .UserAccountFailedLogOnAttempt_Disabled_RiskDescription = clRiskLevelAndDescription.TestRiskDescription_Enabled,
+            .UserAccountFailedLogOnAttempt_Disabled_Risk = clRiskLevelAndDescription.TestRiskLevel_Disabled,
+            .UserAccountFailedLogOnAttempt_Disabled_RiskDescription = clRiskLevelAndDescription.TestRiskDescription_Disabled,
             .UserAccountFailedLogOnAttempt_Disabled_ReportLink = "",
             .lstUserAccountFailedLogOnAttempt_Disabled = New List(Of ClassUserAttributes)
             }
@@ -60,8 +60,8 @@ Partial Module UsersExecutiveSummary
             .UserAccountFailedLogOnAttempt_Enabled_ReportLink = "",
             .lstUserAccountFailedLogOnAttempt_Enabled = New List(Of ClassUserAttributes),
             .UserAccountFailedLogOnAttempt_Disabled = 0,
-            .UserAccountFailedLogOnAttempt_Disabled_Risk = clRiskLevelAndDescription.TestRiskLevel_Enabled,
-            .UserAccountFailedLogOnAttempt_Disabled_RiskDescription = clRiskLevelAndDescription.TestRiskDescription_Enabled,
+            .UserAccountFailedLogOnAttempt_Disabled_Risk = clRiskLevelAndDescription.TestRiskLevel_Disabled,
+            .UserAccountFailedLogOnAttempt_Disabled_RiskDescription = clRiskLevelAndDescription.TestRiskDescription_Disabled,
             .UserAccountFailedLogOnAttempt_Disabled_ReportLink = "",
             .lstUserAccountFailedLogOnAttempt_Disabled = New List(Of ClassUserAttributes)
             }
@@ -79,8 +79,8 @@ Partial Module UsersExecutiveSummary
             .UserAccountFailedLogOnAttempt_Enabled_ReportLink = "",
             .lstUserAccountFailedLogOnAttempt_Enabled = New List(Of ClassUserAttributes),
             .UserAccountFailedLogOnAttempt_Disabled = 0,
-            .UserAccountFailedLogOnAttempt_Disabled_Risk = clRiskLevelAndDescription.TestRiskLevel_Enabled,
-            .UserAccountFailedLogOnAttempt_Disabled_RiskDescription = clRiskLevelAndDescription.TestRiskDescription_Enabled,
+            .UserAccountFailedLogOnAttempt_Disabled_Risk = clRiskLevelAndDescription.TestRiskLevel_Disabled,
+            .UserAccountFailedLogOnAttempt_Disabled_RiskDescription = clRiskLevelAndDescription.TestRiskDescription_Disabled,
             .UserAccountFailedLogOnAttempt_Disabled_ReportLink = "",
             .lstUserAccountFailedLogOnAttempt_Disabled = New List(Of ClassUserAttributes)
             }
@@ -98,8 +98,8 @@ Partial Module UsersExecutiveSummary
             .UserAccountFailedLogOnAttempt_Enabled_ReportLink = "",
             .lstUserAccountFailedLogOnAttempt_Enabled = New List(Of ClassUserAttributes),
             .UserAccountFailedLogOnAttempt_Disabled = 0,
-            .UserAccountFailedLogOnAttempt_Disabled_Risk = clRiskLevelAndDescription.TestRiskLevel_Enabled,
-            .UserAccountFailedLogOnAttempt_Disabled_RiskDescription = clRiskLevelAndDescription.TestRiskDescription_Enabled,
+            .UserAccountFailedLogOnAttempt_Disabled_Risk = clRiskLevelAndDescription.TestRiskLevel_Disabled,
+            .UserAccountFailedLogOnAttempt_Disabled_RiskDescription = clRiskLevelAndDescription.TestRiskDescription_Disabled,
             .UserAccountFailedLogOnAttempt_Disabled_ReportLink = "",
             .lstUserAccountFailedLogOnAttempt_Disabled = New List(Of ClassUserAttributes)
             }
@@ -117,8 +117,8 @@ Partial Module UsersExecutiveSummary
             .UserAccountFailedLogOnAttempt_Enabled_ReportLink = "",
             .lstUserAccountFailedLogOnAttempt_Enabled = New List(Of ClassUserAttributes),
             .UserAccountFailedLogOnAttempt_Disabled = 0,
-            .UserAccountFailedLogOnAttempt_Disabled_Risk = clRiskLevelAndDescription.TestRiskLevel_Enabled,
-            .UserAccountFailedLogOnAttempt_Disabled_RiskDescription = clRiskLevelAndDescription.TestRiskDescription_Enabled,
+            .UserAccountFailedLogOnAttempt_Disabled_Risk = clRiskLevelAndDescription.TestRiskLevel_Disabled,
+            .UserAccountFailedLogOnAttempt_Disabled_RiskDescription = clRiskLevelAndDescription.TestRiskDescription_Disabled,
             .UserAccountFailedLogOnAttempt_Disabled_ReportLink = "",
             .lstUserAccountFailedLogOnAttempt_Disabled = New List(Of ClassUserAttributes)
             }
@@ -138,8 +138,8 @@ Partial Module UsersExecutiveSummary
             .UserAccountFailedLogOnAttempt_Enabled_ReportLink = "",
             .lstUserAccountFailedLogOnAttempt_Enabled = New List(Of ClassUserAttributes),
             .UserAccountFailedLogOnAttempt_Disabled = 0,
-            .UserAccountFailedLogOnAttempt_Disabled_Risk = clRiskLevelAndDescription.TestRiskLevel_Enabled,
-            .UserAccountFailedLogOnAttempt_Disabled_RiskDescription = clRiskLevelAndDescription.TestRiskDescription_Enabled,
+            .UserAccountFailedLogOnAttempt_Disabled_Risk = clRiskLevelAndDescription.TestRiskLevel_Disabled,
+            .UserAccountFailedLogOnAttempt_Disabled_RiskDescription = clRiskLevelAndDescription.TestRiskDescription_Disabled,
             .UserAccountFailedLogOnAttempt_Disabled_ReportLink = "",
             .lstUserAccountFailedLogOnAttempt_Disabled = New List(Of ClassUserAttributes)
             }
