@@ -124,9 +124,9 @@ Partial Module UsersExecutiveSummary
                                 ' get no row and are not counted in the "#" column.
                                 If intTempListSearchResultsIndexPosition >= 0 Then
                                     ' The key joins year, month and day as text, for example 2024,
-                                    ' 3, 7 gives "202437". Its only use is to spot a change of day
+                                    ' 3, 7 gives "2024-3-7". Its only use is to spot a change of day
                                     ' from one row to the next.
-                                    strCurrentYearMonthDay = ClFailedLogOnByYearMonthDayHour.FailedLogOn_Year & ClFailedLogOnByYearMonthDayHour.FailedLogOn_Month & ClFailedLogOnByYearMonthDayHour.FailedLogOn_Day
+                                    strCurrentYearMonthDay = ClFailedLogOnByYearMonthDayHour.FailedLogOn_Year & "-" & ClFailedLogOnByYearMonthDayHour.FailedLogOn_Month & "-" & ClFailedLogOnByYearMonthDayHour.FailedLogOn_Day
                                     ' A matching key means the same day as the row above, so only
                                     ' a detail row is added. Otherwise a day row is written first,
                                     ' then the detail row.
