@@ -34,8 +34,8 @@ Partial Module UsersExecutiveSummary
                                                                                  .UserAccountCreated_Enabled_ReportLink = "",
                                                                                  .lstUserAccountCreated_Enabled = New List(Of ClassUserAttributes),
                                                                                  .UserAccountCreated_Disabled = 0,
-                                                                                 .UserAccountCreated_Disabled_Risk = ClTestRiskLevel.TestRiskLevel_Enabled,
-                                                                                 .UserAccountCreated_Disabled_RiskDescription = ClTestRiskLevel.TestRiskDescription_Enabled,
+                                                                                 .UserAccountCreated_Disabled_Risk = ClTestRiskLevel.TestRiskLevel_Disabled,
+                                                                                 .UserAccountCreated_Disabled_RiskDescription = ClTestRiskLevel.TestRiskDescription_Disabled,
                                                                                  .UserAccountCreated_Disabled_ReportLink = "",
                                                                                  .lstUserAccountCreated_Disabled = New List(Of ClassUserAttributes)}
             GetUserAccountCreatedInformation.Add(ClUserAccountCreated)
@@ -48,8 +48,8 @@ Partial Module UsersExecutiveSummary
                                                                                  .UserAccountCreated_Enabled_ReportLink = "",
                                                                                  .lstUserAccountCreated_Enabled = New List(Of ClassUserAttributes),
                                                                                  .UserAccountCreated_Disabled = 0,
-                                                                                 .UserAccountCreated_Disabled_Risk = ClTestRiskLevel.TestRiskLevel_Enabled,
-                                                                                 .UserAccountCreated_Disabled_RiskDescription = ClTestRiskLevel.TestRiskDescription_Enabled,
+                                                                                 .UserAccountCreated_Disabled_Risk = ClTestRiskLevel.TestRiskLevel_Disabled,
+                                                                                 .UserAccountCreated_Disabled_RiskDescription = ClTestRiskLevel.TestRiskDescription_Disabled,
                                                                                  .UserAccountCreated_Disabled_ReportLink = "",
                                                                                  .lstUserAccountCreated_Disabled = New List(Of ClassUserAttributes)}
             GetUserAccountCreatedInformation.Add(ClUserAccountCreated)
@@ -62,8 +62,8 @@ Partial Module UsersExecutiveSummary
                                                                                  .UserAccountCreated_Enabled_ReportLink = "",
                                                                                  .lstUserAccountCreated_Enabled = New List(Of ClassUserAttributes),
                                                                                  .UserAccountCreated_Disabled = 0,
-                                                                                 .UserAccountCreated_Disabled_Risk = ClTestRiskLevel.TestRiskLevel_Enabled,
-                                                                                 .UserAccountCreated_Disabled_RiskDescription = ClTestRiskLevel.TestRiskDescription_Enabled,
+                                                                                 .UserAccountCreated_Disabled_Risk = ClTestRiskLevel.TestRiskLevel_Disabled,
+                                                                                 .UserAccountCreated_Disabled_RiskDescription = ClTestRiskLevel.TestRiskDescription_Disabled,
                                                                                  .UserAccountCreated_Disabled_ReportLink = "",
                                                                                  .lstUserAccountCreated_Disabled = New List(Of ClassUserAttributes)}
             GetUserAccountCreatedInformation.Add(ClUserAccountCreated)
@@ -76,8 +76,8 @@ Partial Module UsersExecutiveSummary
                                                                                  .UserAccountCreated_Enabled_ReportLink = "",
                                                                                  .lstUserAccountCreated_Enabled = New List(Of ClassUserAttributes),
                                                                                  .UserAccountCreated_Disabled = 0,
-                                                                                 .UserAccountCreated_Disabled_Risk = ClTestRiskLevel.TestRiskLevel_Enabled,
-                                                                                 .UserAccountCreated_Disabled_RiskDescription = ClTestRiskLevel.TestRiskDescription_Enabled,
+                                                                                 .UserAccountCreated_Disabled_Risk = ClTestRiskLevel.TestRiskLevel_Disabled,
+                                                                                 .UserAccountCreated_Disabled_RiskDescription = ClTestRiskLevel.TestRiskDescription_Disabled,
                                                                                  .UserAccountCreated_Disabled_ReportLink = "",
                                                                                  .lstUserAccountCreated_Disabled = New List(Of ClassUserAttributes)}
             GetUserAccountCreatedInformation.Add(ClUserAccountCreated)
@@ -90,8 +90,8 @@ Partial Module UsersExecutiveSummary
                                                                                  .UserAccountCreated_Enabled_ReportLink = "",
                                                                                  .lstUserAccountCreated_Enabled = New List(Of ClassUserAttributes),
                                                                                  .UserAccountCreated_Disabled = 0,
-                                                                                 .UserAccountCreated_Disabled_Risk = ClTestRiskLevel.TestRiskLevel_Enabled,
-                                                                                 .UserAccountCreated_Disabled_RiskDescription = ClTestRiskLevel.TestRiskDescription_Enabled,
+                                                                                 .UserAccountCreated_Disabled_Risk = ClTestRiskLevel.TestRiskLevel_Disabled,
+                                                                                 .UserAccountCreated_Disabled_RiskDescription = ClTestRiskLevel.TestRiskDescription_Disabled,
                                                                                  .UserAccountCreated_Disabled_ReportLink = "",
                                                                                  .lstUserAccountCreated_Disabled = New List(Of ClassUserAttributes)}
             GetUserAccountCreatedInformation.Add(ClUserAccountCreated)
@@ -104,8 +104,8 @@ Partial Module UsersExecutiveSummary
                                                                                  .UserAccountCreated_Enabled_ReportLink = "",
                                                                                  .lstUserAccountCreated_Enabled = New List(Of ClassUserAttributes),
                                                                                  .UserAccountCreated_Disabled = 0,
-                                                                                 .UserAccountCreated_Disabled_Risk = ClTestRiskLevel.TestRiskLevel_Enabled,
-                                                                                 .UserAccountCreated_Disabled_RiskDescription = ClTestRiskLevel.TestRiskDescription_Enabled,
+                                                                                 .UserAccountCreated_Disabled_Risk = ClTestRiskLevel.TestRiskLevel_Disabled,
+                                                                                 .UserAccountCreated_Disabled_RiskDescription = ClTestRiskLevel.TestRiskDescription_Disabled,
                                                                                  .UserAccountCreated_Disabled_ReportLink = "",
                                                                                  .lstUserAccountCreated_Disabled = New List(Of ClassUserAttributes)}
 
@@ -121,8 +121,8 @@ Partial Module UsersExecutiveSummary
                                                                                  .UserAccountCreated_Enabled_ReportLink = "",
                                                                                  .lstUserAccountCreated_Enabled = New List(Of ClassUserAttributes),
                                                                                  .UserAccountCreated_Disabled = 0,
-                                                                                 .UserAccountCreated_Disabled_Risk = ClTestRiskLevel.TestRiskLevel_Enabled,
-                                                                                 .UserAccountCreated_Disabled_RiskDescription = ClTestRiskLevel.TestRiskDescription_Enabled,
+                                                                                 .UserAccountCreated_Disabled_Risk = ClTestRiskLevel.TestRiskLevel_Disabled,
+                                                                                 .UserAccountCreated_Disabled_RiskDescription = ClTestRiskLevel.TestRiskDescription_Disabled,
                                                                                  .UserAccountCreated_Disabled_ReportLink = "",
                                                                                  .lstUserAccountCreated_Disabled = New List(Of ClassUserAttributes)}
 
@@ -304,8 +304,8 @@ Partial Module UsersExecutiveSummary
                                                                                  .UserAccountChanged_Enabled_ReportLink = "",
                                                                                  .lstUserAccountChanged_Enabled = New List(Of ClassUserAttributes),
                                                                                  .UserAccountChanged_Disabled = 0,
-                                                                                 .UserAccountChanged_Disabled_Risk = ClTestRiskLevel.TestRiskLevel_Enabled,
-                                                                                 .UserAccountChanged_Disabled_RiskDescription = ClTestRiskLevel.TestRiskDescription_Enabled,
+                                                                                 .UserAccountChanged_Disabled_Risk = ClTestRiskLevel.TestRiskLevel_Disabled,
+                                                                                 .UserAccountChanged_Disabled_RiskDescription = ClTestRiskLevel.TestRiskDescription_Disabled,
                                                                                  .UserAccountChanged_Disabled_ReportLink = "",
                                                                                  .lstUserAccountChanged_Disabled = New List(Of ClassUserAttributes)}
             GetUserAccountChangedInformation.Add(ClUserAccountChanged)
@@ -318,8 +318,8 @@ Partial Module UsersExecutiveSummary
                                                                                  .UserAccountChanged_Enabled_ReportLink = "",
                                                                                  .lstUserAccountChanged_Enabled = New List(Of ClassUserAttributes),
                                                                                  .UserAccountChanged_Disabled = 0,
-                                                                                 .UserAccountChanged_Disabled_Risk = ClTestRiskLevel.TestRiskLevel_Enabled,
-                                                                                 .UserAccountChanged_Disabled_RiskDescription = ClTestRiskLevel.TestRiskDescription_Enabled,
+                                                                                 .UserAccountChanged_Disabled_Risk = ClTestRiskLevel.TestRiskLevel_Disabled,
+                                                                                 .UserAccountChanged_Disabled_RiskDescription = ClTestRiskLevel.TestRiskDescription_Disabled,
                                                                                  .UserAccountChanged_Disabled_ReportLink = "",
                                                                                  .lstUserAccountChanged_Disabled = New List(Of ClassUserAttributes)}
             GetUserAccountChangedInformation.Add(ClUserAccountChanged)
@@ -332,8 +332,8 @@ Partial Module UsersExecutiveSummary
                                                                                  .UserAccountChanged_Enabled_ReportLink = "",
                                                                                  .lstUserAccountChanged_Enabled = New List(Of ClassUserAttributes),
                                                                                  .UserAccountChanged_Disabled = 0,
-                                                                                 .UserAccountChanged_Disabled_Risk = ClTestRiskLevel.TestRiskLevel_Enabled,
-                                                                                 .UserAccountChanged_Disabled_RiskDescription = ClTestRiskLevel.TestRiskDescription_Enabled,
+                                                                                 .UserAccountChanged_Disabled_Risk = ClTestRiskLevel.TestRiskLevel_Disabled,
+                                                                                 .UserAccountChanged_Disabled_RiskDescription = ClTestRiskLevel.TestRiskDescription_Disabled,
                                                                                  .UserAccountChanged_Disabled_ReportLink = "",
                                                                                  .lstUserAccountChanged_Disabled = New List(Of ClassUserAttributes)}
             GetUserAccountChangedInformation.Add(ClUserAccountChanged)
@@ -346,8 +346,8 @@ Partial Module UsersExecutiveSummary
                                                                                  .UserAccountChanged_Enabled_ReportLink = "",
                                                                                  .lstUserAccountChanged_Enabled = New List(Of ClassUserAttributes),
                                                                                  .UserAccountChanged_Disabled = 0,
-                                                                                 .UserAccountChanged_Disabled_Risk = ClTestRiskLevel.TestRiskLevel_Enabled,
-                                                                                 .UserAccountChanged_Disabled_RiskDescription = ClTestRiskLevel.TestRiskDescription_Enabled,
+                                                                                 .UserAccountChanged_Disabled_Risk = ClTestRiskLevel.TestRiskLevel_Disabled,
+                                                                                 .UserAccountChanged_Disabled_RiskDescription = ClTestRiskLevel.TestRiskDescription_Disabled,
                                                                                  .UserAccountChanged_Disabled_ReportLink = "",
                                                                                  .lstUserAccountChanged_Disabled = New List(Of ClassUserAttributes)}
             GetUserAccountChangedInformation.Add(ClUserAccountChanged)
@@ -360,8 +360,8 @@ Partial Module UsersExecutiveSummary
                                                                                  .UserAccountChanged_Enabled_ReportLink = "",
                                                                                  .lstUserAccountChanged_Enabled = New List(Of ClassUserAttributes),
                                                                                  .UserAccountChanged_Disabled = 0,
-                                                                                 .UserAccountChanged_Disabled_Risk = ClTestRiskLevel.TestRiskLevel_Enabled,
-                                                                                 .UserAccountChanged_Disabled_RiskDescription = ClTestRiskLevel.TestRiskDescription_Enabled,
+                                                                                 .UserAccountChanged_Disabled_Risk = ClTestRiskLevel.TestRiskLevel_Disabled,
+                                                                                 .UserAccountChanged_Disabled_RiskDescription = ClTestRiskLevel.TestRiskDescription_Disabled,
                                                                                  .UserAccountChanged_Disabled_ReportLink = "",
                                                                                  .lstUserAccountChanged_Disabled = New List(Of ClassUserAttributes)}
             GetUserAccountChangedInformation.Add(ClUserAccountChanged)
@@ -374,8 +374,8 @@ Partial Module UsersExecutiveSummary
                                                                                  .UserAccountChanged_Enabled_ReportLink = "",
                                                                                  .lstUserAccountChanged_Enabled = New List(Of ClassUserAttributes),
                                                                                  .UserAccountChanged_Disabled = 0,
-                                                                                 .UserAccountChanged_Disabled_Risk = ClTestRiskLevel.TestRiskLevel_Enabled,
-                                                                                 .UserAccountChanged_Disabled_RiskDescription = ClTestRiskLevel.TestRiskDescription_Enabled,
+                                                                                 .UserAccountChanged_Disabled_Risk = ClTestRiskLevel.TestRiskLevel_Disabled,
+                                                                                 .UserAccountChanged_Disabled_RiskDescription = ClTestRiskLevel.TestRiskDescription_Disabled,
                                                                                  .UserAccountChanged_Disabled_ReportLink = "",
                                                                                  .lstUserAccountChanged_Disabled = New List(Of ClassUserAttributes)}
 
@@ -392,8 +392,8 @@ Partial Module UsersExecutiveSummary
                                                                                  .UserAccountChanged_Enabled_ReportLink = "",
                                                                                  .lstUserAccountChanged_Enabled = New List(Of ClassUserAttributes),
                                                                                  .UserAccountChanged_Disabled = 0,
-                                                                                 .UserAccountChanged_Disabled_Risk = ClTestRiskLevel.TestRiskLevel_Enabled,
-                                                                                 .UserAccountChanged_Disabled_RiskDescription = ClTestRiskLevel.TestRiskDescription_Enabled,
+                                                                                 .UserAccountChanged_Disabled_Risk = ClTestRiskLevel.TestRiskLevel_Disabled,
+                                                                                 .UserAccountChanged_Disabled_RiskDescription = ClTestRiskLevel.TestRiskDescription_Disabled,
                                                                                  .UserAccountChanged_Disabled_ReportLink = "",
                                                                                  .lstUserAccountChanged_Disabled = New List(Of ClassUserAttributes)}
 
