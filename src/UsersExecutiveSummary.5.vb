@@ -185,146 +185,146 @@ Partial Module UsersExecutiveSummary
             ' attribute.
             SQL &= "ORDER BY UPPER(O.Name);"
 
-            Dim cmdValidate = New SqliteCommand(SQL, sqlDBConnection)
-            Dim readerObjects As SqliteDataReader = cmdValidate.ExecuteReader()
+            Using cmdValidate As New SqliteCommand(SQL, sqlDBConnection), readerObjects As SqliteDataReader = cmdValidate.ExecuteReader()
 
-            Do While readerObjects.Read()
-                ' The UAC_ columns are read with Convert.ToInt32(String). A user whose UAC_
-                ' attribute is missing gives '', which throws FormatException. That exception ends
-                ' the whole loop, not just this user. Columns 3, 4, 7, 8, 37 and 59 to 62 are set
-                ' after this initializer.
-                Dim objUsersAttributes As New ClassUserAttributes With {
-                    .IDAdObject = readerObjects.GetInt32(0),
-                    .ObjectGUID = readerObjects.GetString(1),
-                    .ACCOUNTEXPIRES = readerObjects.GetString(2),
-                    .ALTRECIPIENT = readerObjects.GetString(5),
-                    .ALTRECIPIENTBL = readerObjects.GetString(6),
-                    .CN = readerObjects.GetString(9),
-                    .DESCRIPTION = readerObjects.GetString(10),
-                    .DISPLAYNAME = readerObjects.GetString(11),
-                    .DISTINGUISHEDNAME = readerObjects.GetString(12),
-                    .HOMEMDB = readerObjects.GetString(13),
-                    .ISCRITICALSYSTEMOBJECT = readerObjects.GetString(14),
-                    .LASTLOGON = readerObjects.GetString(15),
-                    .LASTLOGONTIMESTAMP = readerObjects.GetString(16),
-                    .LOCKOUTTIME = readerObjects.GetString(17),
-                    .LOGONCOUNT = Convert.ToInt32(readerObjects.GetDouble(18)),
-                    .LOGONHOURS = readerObjects.GetString(19),
-                    .MAIL = readerObjects.GetString(20),
-                    .MAILNICKNAME = readerObjects.GetString(21),
-                    .MANAGEDOBJECTS = SplitStringValues(readerObjects.GetString(22)),
-                    .NAME = readerObjects.GetString(23),
-                    .OBJECTSID = readerObjects.GetString(24),
-                    .PASSWORDEXPIRATIONDATE = readerObjects.GetString(25),
-                    .PATH = readerObjects.GetString(26),
-                    .PRIMARYGROUPID = readerObjects.GetString(27),
-                    .PROTOCOLSETTINGS = readerObjects.GetString(28),
-                    .PUBLICDELEGATES = readerObjects.GetString(29),
-                    .PUBLICDELEGATESBL = readerObjects.GetString(30),
-                    .PWDLASTSET = readerObjects.GetString(31),
-                    .SAMACCOUNTNAME = readerObjects.GetString(32),
-                    .SAMACCOUNTTYPE = readerObjects.GetString(33),
-                    .SERVICEPRINCIPALNAME = readerObjects.GetString(34),
-                    .SHOWINADVANCEDVIEWONLY = readerObjects.GetString(35),
-                    .SIDHISTORY = readerObjects.GetString(36),
-                    .UAC_02_ACCOUNTDISABLE = Convert.ToInt32(readerObjects.GetString(38)),
-                    .UAC_04_HOMEDIR_REQUIRED = Convert.ToInt32(readerObjects.GetString(39)),
-                    .UAC_05_LOCKOUT = Convert.ToInt32(readerObjects.GetString(40)),
-                    .UAC_06_PASSWD_NOTREQD = Convert.ToInt32(readerObjects.GetString(41)),
-                    .UAC_07_PASSWD_CANT_CHANGE = Convert.ToInt32(readerObjects.GetString(42)),
-                    .UAC_08_ENCRYPTED_TEXT_PWD_ALLOWED = Convert.ToInt32(readerObjects.GetString(43)),
-                    .UAC_10_NORMAL_ACCOUNT = Convert.ToInt32(readerObjects.GetString(44)),
-                    .UAC_12_INTERDOMAIN_TRUST_ACCOUNT = Convert.ToInt32(readerObjects.GetString(45)),
-                    .UAC_13_WORKSTATION_TRUST_ACCOUNT = Convert.ToInt32(readerObjects.GetString(46)),
-                    .UAC_14_SERVER_TRUST_ACCOUNT = Convert.ToInt32(readerObjects.GetString(47)),
-                    .UAC_17_DONT_EXPIRE_PASSWORD = Convert.ToInt32(readerObjects.GetString(48)),
-                    .UAC_18_MNS_LOGON_ACCOUNT = Convert.ToInt32(readerObjects.GetString(49)),
-                    .UAC_19_SMARTCARD_REQUIRED = Convert.ToInt32(readerObjects.GetString(50)),
-                    .UAC_20_TRUSTED_FOR_DELEGATION = Convert.ToInt32(readerObjects.GetString(51)),
-                    .UAC_21_NOT_DELEGATED = Convert.ToInt32(readerObjects.GetString(52)),
-                    .UAC_22_USE_DES_KEY_ONLY = Convert.ToInt32(readerObjects.GetString(53)),
-                    .UAC_23_DONT_REQ_PREAUTH = Convert.ToInt32(readerObjects.GetString(54)),
-                    .UAC_24_PASSWORD_EXPIRED = Convert.ToInt32(readerObjects.GetString(55)),
-                    .UAC_25_TRUSTED_TO_AUTH_FOR_DELEGATION = Convert.ToInt32(readerObjects.GetString(56)),
-                    .UAC_26_NO_AUTH_DATA_REQUIRED = Convert.ToInt32(readerObjects.GetString(57)),
-                    .UAC_27_PARTIAL_SECRETS_ACCOUNT = Convert.ToInt32(readerObjects.GetString(58)),
-                    .USERPRINCIPALNAME = readerObjects.GetString(63),
-                    .WHENCHANGED = readerObjects.GetString(64),
-                    .WHENCREATED = readerObjects.GetString(65),
-                    .WWWHOMEPAGE = readerObjects.GetString(66),
-                    .OBJECTCATEGORY = readerObjects.GetString(68),
-                    .OBJECTCLASS = readerObjects.GetString(69)
-                }
-                ' TRUE in any case (the inventory stores True or False), after trimming, gives
-                ' True. '' or anything else gives False.
-                If readerObjects.GetString(3).Trim().ToUpper = "TRUE" Then
-                    objUsersAttributes.ACCOUNTLOCKED = True
-                Else
-                    objUsersAttributes.ACCOUNTLOCKED = False
-                End If
-                ' Only the text "1" counts as set. Any other value, including '' or "2", stores 0.
-                If readerObjects.GetString(4).Trim() = "1" Then
-                    objUsersAttributes.ADMINCOUNT = 1
-                Else
-                    objUsersAttributes.ADMINCOUNT = 0
-                End If
-                ' A missing value becomes the text "0", so later code always receives a non-empty
-                ' string.
-                Dim BadPasswordTime As String = readerObjects.GetString(7)
-                If BadPasswordTime.Trim.Length > 0 Then
-                    objUsersAttributes.BADPASSWORDTIME = BadPasswordTime
-                Else
-                    objUsersAttributes.BADPASSWORDTIME = "0"
-                End If
-                ' Convert.ToInt32(Double) rounds to the nearest integer, with halves going to
-                ' even. A stored 4 becomes 4.0 from SUM and returns as 4. A sum beyond Int32 range
-                ' throws OverflowException.
-                Dim BadPasswordCount As Integer = Convert.ToInt32(readerObjects.GetDouble(8))
-                objUsersAttributes.BADPWDCOUNT = BadPasswordCount
-                ' Only the presence of a photo is kept. The image data is not stored.
-                If readerObjects.GetString(37).Trim.Length > 0 Then
-                    objUsersAttributes.THUMBNAILPHOTO = True
-                Else
-                    objUsersAttributes.THUMBNAILPHOTO = False
-                End If
-                ' An empty value or the literal text "NULL" gives 0. Any other non-numeric text,
-                ' or a number above Int32.MaxValue, throws and ends the loop.
-                Dim strUAC As String = readerObjects.GetString(59)
-                If strUAC.Trim.Length > 0 And strUAC <> "NULL" Then
-                    objUsersAttributes.USERACCOUNTCONTROL = Convert.ToInt32(strUAC)
-                Else
-                    objUsersAttributes.USERACCOUNTCONTROL = 0
-                End If
+                Do While readerObjects.Read()
+                    ' The UAC_ columns are read with Convert.ToInt32(String). A user whose UAC_
+                    ' attribute is missing gives '', which throws FormatException. That exception ends
+                    ' the whole loop, not just this user. Columns 3, 4, 7, 8, 37 and 59 to 62 are set
+                    ' after this initializer.
+                    Dim objUsersAttributes As New ClassUserAttributes With {
+                        .IDAdObject = readerObjects.GetInt32(0),
+                        .ObjectGUID = readerObjects.GetString(1),
+                        .ACCOUNTEXPIRES = readerObjects.GetString(2),
+                        .ALTRECIPIENT = readerObjects.GetString(5),
+                        .ALTRECIPIENTBL = readerObjects.GetString(6),
+                        .CN = readerObjects.GetString(9),
+                        .DESCRIPTION = readerObjects.GetString(10),
+                        .DISPLAYNAME = readerObjects.GetString(11),
+                        .DISTINGUISHEDNAME = readerObjects.GetString(12),
+                        .HOMEMDB = readerObjects.GetString(13),
+                        .ISCRITICALSYSTEMOBJECT = readerObjects.GetString(14),
+                        .LASTLOGON = readerObjects.GetString(15),
+                        .LASTLOGONTIMESTAMP = readerObjects.GetString(16),
+                        .LOCKOUTTIME = readerObjects.GetString(17),
+                        .LOGONCOUNT = Convert.ToInt32(readerObjects.GetDouble(18)),
+                        .LOGONHOURS = readerObjects.GetString(19),
+                        .MAIL = readerObjects.GetString(20),
+                        .MAILNICKNAME = readerObjects.GetString(21),
+                        .MANAGEDOBJECTS = SplitStringValues(readerObjects.GetString(22)),
+                        .NAME = readerObjects.GetString(23),
+                        .OBJECTSID = readerObjects.GetString(24),
+                        .PASSWORDEXPIRATIONDATE = readerObjects.GetString(25),
+                        .PATH = readerObjects.GetString(26),
+                        .PRIMARYGROUPID = readerObjects.GetString(27),
+                        .PROTOCOLSETTINGS = readerObjects.GetString(28),
+                        .PUBLICDELEGATES = readerObjects.GetString(29),
+                        .PUBLICDELEGATESBL = readerObjects.GetString(30),
+                        .PWDLASTSET = readerObjects.GetString(31),
+                        .SAMACCOUNTNAME = readerObjects.GetString(32),
+                        .SAMACCOUNTTYPE = readerObjects.GetString(33),
+                        .SERVICEPRINCIPALNAME = readerObjects.GetString(34),
+                        .SHOWINADVANCEDVIEWONLY = readerObjects.GetString(35),
+                        .SIDHISTORY = readerObjects.GetString(36),
+                        .UAC_02_ACCOUNTDISABLE = Convert.ToInt32(readerObjects.GetString(38)),
+                        .UAC_04_HOMEDIR_REQUIRED = Convert.ToInt32(readerObjects.GetString(39)),
+                        .UAC_05_LOCKOUT = Convert.ToInt32(readerObjects.GetString(40)),
+                        .UAC_06_PASSWD_NOTREQD = Convert.ToInt32(readerObjects.GetString(41)),
+                        .UAC_07_PASSWD_CANT_CHANGE = Convert.ToInt32(readerObjects.GetString(42)),
+                        .UAC_08_ENCRYPTED_TEXT_PWD_ALLOWED = Convert.ToInt32(readerObjects.GetString(43)),
+                        .UAC_10_NORMAL_ACCOUNT = Convert.ToInt32(readerObjects.GetString(44)),
+                        .UAC_12_INTERDOMAIN_TRUST_ACCOUNT = Convert.ToInt32(readerObjects.GetString(45)),
+                        .UAC_13_WORKSTATION_TRUST_ACCOUNT = Convert.ToInt32(readerObjects.GetString(46)),
+                        .UAC_14_SERVER_TRUST_ACCOUNT = Convert.ToInt32(readerObjects.GetString(47)),
+                        .UAC_17_DONT_EXPIRE_PASSWORD = Convert.ToInt32(readerObjects.GetString(48)),
+                        .UAC_18_MNS_LOGON_ACCOUNT = Convert.ToInt32(readerObjects.GetString(49)),
+                        .UAC_19_SMARTCARD_REQUIRED = Convert.ToInt32(readerObjects.GetString(50)),
+                        .UAC_20_TRUSTED_FOR_DELEGATION = Convert.ToInt32(readerObjects.GetString(51)),
+                        .UAC_21_NOT_DELEGATED = Convert.ToInt32(readerObjects.GetString(52)),
+                        .UAC_22_USE_DES_KEY_ONLY = Convert.ToInt32(readerObjects.GetString(53)),
+                        .UAC_23_DONT_REQ_PREAUTH = Convert.ToInt32(readerObjects.GetString(54)),
+                        .UAC_24_PASSWORD_EXPIRED = Convert.ToInt32(readerObjects.GetString(55)),
+                        .UAC_25_TRUSTED_TO_AUTH_FOR_DELEGATION = Convert.ToInt32(readerObjects.GetString(56)),
+                        .UAC_26_NO_AUTH_DATA_REQUIRED = Convert.ToInt32(readerObjects.GetString(57)),
+                        .UAC_27_PARTIAL_SECRETS_ACCOUNT = Convert.ToInt32(readerObjects.GetString(58)),
+                        .USERPRINCIPALNAME = readerObjects.GetString(63),
+                        .WHENCHANGED = readerObjects.GetString(64),
+                        .WHENCREATED = readerObjects.GetString(65),
+                        .WWWHOMEPAGE = readerObjects.GetString(66),
+                        .OBJECTCATEGORY = readerObjects.GetString(68),
+                        .OBJECTCLASS = readerObjects.GetString(69)
+                    }
+                    ' TRUE in any case (the inventory stores True or False), after trimming, gives
+                    ' True. '' or anything else gives False.
+                    If readerObjects.GetString(3).Trim().ToUpper = "TRUE" Then
+                        objUsersAttributes.ACCOUNTLOCKED = True
+                    Else
+                        objUsersAttributes.ACCOUNTLOCKED = False
+                    End If
+                    ' Only the text "1" counts as set. Any other value, including '' or "2", stores 0.
+                    If readerObjects.GetString(4).Trim() = "1" Then
+                        objUsersAttributes.ADMINCOUNT = 1
+                    Else
+                        objUsersAttributes.ADMINCOUNT = 0
+                    End If
+                    ' A missing value becomes the text "0", so later code always receives a non-empty
+                    ' string.
+                    Dim BadPasswordTime As String = readerObjects.GetString(7)
+                    If BadPasswordTime.Trim.Length > 0 Then
+                        objUsersAttributes.BADPASSWORDTIME = BadPasswordTime
+                    Else
+                        objUsersAttributes.BADPASSWORDTIME = "0"
+                    End If
+                    ' Convert.ToInt32(Double) rounds to the nearest integer, with halves going to
+                    ' even. A stored 4 becomes 4.0 from SUM and returns as 4. A sum beyond Int32 range
+                    ' throws OverflowException.
+                    Dim BadPasswordCount As Integer = Convert.ToInt32(readerObjects.GetDouble(8))
+                    objUsersAttributes.BADPWDCOUNT = BadPasswordCount
+                    ' Only the presence of a photo is kept. The image data is not stored.
+                    If readerObjects.GetString(37).Trim.Length > 0 Then
+                        objUsersAttributes.THUMBNAILPHOTO = True
+                    Else
+                        objUsersAttributes.THUMBNAILPHOTO = False
+                    End If
+                    ' An empty value or the literal text "NULL" gives 0. Any other non-numeric text,
+                    ' or a number above Int32.MaxValue, throws and ends the loop.
+                    Dim strUAC As String = readerObjects.GetString(59)
+                    If strUAC.Trim.Length > 0 And strUAC <> "NULL" Then
+                        objUsersAttributes.USERACCOUNTCONTROL = Convert.ToInt32(strUAC)
+                    Else
+                        objUsersAttributes.USERACCOUNTCONTROL = 0
+                    End If
 
-                ' Defaults to True. Only "FALSE" in any letter case clears it, so a missing value
-                ' counts as able to change the password.
-                If readerObjects.GetString(60).Trim.ToUpper = "FALSE" Then
-                    objUsersAttributes.USERCANCHANGEPASSWORD = False
-                Else
-                    objUsersAttributes.USERCANCHANGEPASSWORD = True
-                End If
-                ' Only whether a certificate value exists is kept, not its content.
-                If readerObjects.GetString(61).Trim.Length > 0 Then
-                    objUsersAttributes.USERCERTIFICATE = True
-                Else
-                    objUsersAttributes.USERCERTIFICATE = False
-                End If
-                ' Only whether the user has parameters is kept, not their content.
-                If readerObjects.GetString(62).Trim.Length > 0 Then
-                    objUsersAttributes.USERPARAMETERS = True
-                Else
-                    objUsersAttributes.USERPARAMETERS = False
-                End If
+                    ' Defaults to True. Only "FALSE" in any letter case clears it, so a missing value
+                    ' counts as able to change the password.
+                    If readerObjects.GetString(60).Trim.ToUpper = "FALSE" Then
+                        objUsersAttributes.USERCANCHANGEPASSWORD = False
+                    Else
+                        objUsersAttributes.USERCANCHANGEPASSWORD = True
+                    End If
+                    ' Only whether a certificate value exists is kept, not its content.
+                    If readerObjects.GetString(61).Trim.Length > 0 Then
+                        objUsersAttributes.USERCERTIFICATE = True
+                    Else
+                        objUsersAttributes.USERCERTIFICATE = False
+                    End If
+                    ' Only whether the user has parameters is kept, not their content.
+                    If readerObjects.GetString(62).Trim.Length > 0 Then
+                        objUsersAttributes.USERPARAMETERS = True
+                    Else
+                        objUsersAttributes.USERPARAMETERS = False
+                    End If
 
-                ' Defaults to False. Only "TRUE" in any letter case sets it, so a missing value
-                ' means dial-in is not allowed.
-                If readerObjects.GetString(67).Trim.ToUpper = "TRUE" Then
-                    objUsersAttributes.MSNPALLOWDIALIN = True
-                Else
-                    objUsersAttributes.MSNPALLOWDIALIN = False
-                End If
-                lstUserAttributes.Add(objUsersAttributes)
-            Loop
+                    ' Defaults to False. Only "TRUE" in any letter case sets it, so a missing value
+                    ' means dial-in is not allowed.
+                    If readerObjects.GetString(67).Trim.ToUpper = "TRUE" Then
+                        objUsersAttributes.MSNPALLOWDIALIN = True
+                    Else
+                        objUsersAttributes.MSNPALLOWDIALIN = False
+                    End If
+                    lstUserAttributes.Add(objUsersAttributes)
+                Loop
+            End Using
 
         Catch ex As Exception
             ' Errors are logged and not rethrown. A failure on one user silently drops it and
