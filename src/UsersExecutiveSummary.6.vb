@@ -11,8 +11,8 @@ Partial Module UsersExecutiveSummary
     ''' <summary>
     ''' This builds one results row from the collected user attributes. For each check it keeps a
     ''' count and a list per enabled or disabled state, then attaches the stored risk level and
-    ''' description to each check. A Nothing list throws at the For Each. That exception is caught
-    ''' below, and a row with zero counts and no risk levels is returned.
+    ''' description to each check. A Nothing list throws at the For Each. That exception is logged
+    ''' below and then passed on to the caller.
     ''' </summary>
     Private Function GetUserAccountsTestResults(lstClUserAttributes As List(Of PublicVariables.ClassUserAttributes)) As PublicVariables.ClassUserAccountsTestResults
 
@@ -469,14 +469,12 @@ Partial Module UsersExecutiveSummary
             row.PasswordEncryptedInReversibleFormUserAccounts_Disabled_RiskDescription = objRiskLevelAndDescription.TestRiskDescription_Disabled
 
         Catch ex As Exception
-            ' Errors are logged and swallowed, so the caller always gets a row back and never sees
-            ' the exception. That row is only partly filled. It holds counts for the accounts
-            ' handled before the failure, and risk levels only for the lookups that finished
-            ' before it. Any lookup that did not run leaves its risk fields at the class defaults.
+            ' Errors are logged and then passed on to the caller, so a partly filled row is never
+            ' returned as if it were complete.
             InsertRecords.InsertErrorLog(System.Reflection.MethodBase.GetCurrentMethod().Name, "Function", ex)
+            Throw
         End Try
-        ' The row is returned on both the normal path and the error path. Callers cannot tell a
-        ' complete result from a partial one by the return value alone.
+        ' The row is returned only when every count and every risk lookup has finished.
         Return row
     End Function
 
