@@ -480,7 +480,7 @@ Partial Module UsersExecutiveSummary
 
                 If Not itmClUserAttributes.ACCOUNTEXPIRES.ToUpper = "0" _
                        And Not itmClUserAttributes.ACCOUNTEXPIRES.ToUpper = "" _
-                       And Not IsDate(itmClUserAttributes.ACCOUNTEXPIRES) Then
+                       And IsDate(itmClUserAttributes.ACCOUNTEXPIRES) Then
                     If IsDate(itmClUserAttributes.ACCOUNTEXPIRES) Then
                         Dim numDays = Convert.ToDateTime(itmClUserAttributes.ACCOUNTEXPIRES) - Now
                         Select Case numDays.TotalDays
