@@ -27,8 +27,8 @@ Public Function GetUserAccountPasswordLastSetInformation(
             .UserAccountPasswordLastSet_Enabled_ReportLink = "",
             .lstUserAccountPasswordLastSet_Enabled = New List(Of PublicVariables.ClassUserAttributes),
             .UserAccountPasswordLastSet_Disabled = 0,
-            .UserAccountPasswordLastSet_Disabled_Risk = datePeriodRiskLevelDescription.TestRiskLevel_Enabled,
-            .UserAccountPasswordLastSet_Disabled_RiskDescription = datePeriodRiskLevelDescription.TestRiskDescription_Enabled,
+            .UserAccountPasswordLastSet_Disabled_Risk = datePeriodRiskLevelDescription.TestRiskLevel_Disabled,
+            .UserAccountPasswordLastSet_Disabled_RiskDescription = datePeriodRiskLevelDescription.TestRiskDescription_Disabled,
             .UserAccountPasswordLastSet_Disabled_ReportLink = "",
             .lstUserAccountPasswordLastSet_Disabled = New List(Of PublicVariables.ClassUserAttributes)
         }
@@ -48,8 +48,8 @@ Public Function GetUserAccountPasswordLastSetInformation(
             .UserAccountPasswordLastSet_Enabled_ReportLink = "",
             .lstUserAccountPasswordLastSet_Enabled = New List(Of PublicVariables.ClassUserAttributes),
             .UserAccountPasswordLastSet_Disabled = 0,
-            .UserAccountPasswordLastSet_Disabled_Risk = datePeriodRiskLevelDescription.TestRiskLevel_Enabled,
-            .UserAccountPasswordLastSet_Disabled_RiskDescription = datePeriodRiskLevelDescription.TestRiskDescription_Enabled,
+            .UserAccountPasswordLastSet_Disabled_Risk = datePeriodRiskLevelDescription.TestRiskLevel_Disabled,
+            .UserAccountPasswordLastSet_Disabled_RiskDescription = datePeriodRiskLevelDescription.TestRiskDescription_Disabled,
             .UserAccountPasswordLastSet_Disabled_ReportLink = "",
             .lstUserAccountPasswordLastSet_Disabled = New List(Of PublicVariables.ClassUserAttributes)
         }
@@ -67,8 +67,8 @@ Public Function GetUserAccountPasswordLastSetInformation(
             .UserAccountPasswordLastSet_Enabled_ReportLink = "",
             .lstUserAccountPasswordLastSet_Enabled = New List(Of PublicVariables.ClassUserAttributes),
             .UserAccountPasswordLastSet_Disabled = 0,
-            .UserAccountPasswordLastSet_Disabled_Risk = datePeriodRiskLevelDescription.TestRiskLevel_Enabled,
-            .UserAccountPasswordLastSet_Disabled_RiskDescription = datePeriodRiskLevelDescription.TestRiskDescription_Enabled,
+            .UserAccountPasswordLastSet_Disabled_Risk = datePeriodRiskLevelDescription.TestRiskLevel_Disabled,
+            .UserAccountPasswordLastSet_Disabled_RiskDescription = datePeriodRiskLevelDescription.TestRiskDescription_Disabled,
             .UserAccountPasswordLastSet_Disabled_ReportLink = "",
             .lstUserAccountPasswordLastSet_Disabled = New List(Of PublicVariables.ClassUserAttributes)
         }
@@ -86,8 +86,8 @@ Public Function GetUserAccountPasswordLastSetInformation(
             .UserAccountPasswordLastSet_Enabled_ReportLink = "",
             .lstUserAccountPasswordLastSet_Enabled = New List(Of PublicVariables.ClassUserAttributes),
             .UserAccountPasswordLastSet_Disabled = 0,
-            .UserAccountPasswordLastSet_Disabled_Risk = datePeriodRiskLevelDescription.TestRiskLevel_Enabled,
-            .UserAccountPasswordLastSet_Disabled_RiskDescription = datePeriodRiskLevelDescription.TestRiskDescription_Enabled,
+            .UserAccountPasswordLastSet_Disabled_Risk = datePeriodRiskLevelDescription.TestRiskLevel_Disabled,
+            .UserAccountPasswordLastSet_Disabled_RiskDescription = datePeriodRiskLevelDescription.TestRiskDescription_Disabled,
             .UserAccountPasswordLastSet_Disabled_ReportLink = "",
             .lstUserAccountPasswordLastSet_Disabled = New List(Of PublicVariables.ClassUserAttributes)
         }
@@ -105,8 +105,8 @@ Public Function GetUserAccountPasswordLastSetInformation(
             .UserAccountPasswordLastSet_Enabled_ReportLink = "",
             .lstUserAccountPasswordLastSet_Enabled = New List(Of PublicVariables.ClassUserAttributes),
             .UserAccountPasswordLastSet_Disabled = 0,
-            .UserAccountPasswordLastSet_Disabled_Risk = datePeriodRiskLevelDescription.TestRiskLevel_Enabled,
-            .UserAccountPasswordLastSet_Disabled_RiskDescription = datePeriodRiskLevelDescription.TestRiskDescription_Enabled,
+            .UserAccountPasswordLastSet_Disabled_Risk = datePeriodRiskLevelDescription.TestRiskLevel_Disabled,
+            .UserAccountPasswordLastSet_Disabled_RiskDescription = datePeriodRiskLevelDescription.TestRiskDescription_Disabled,
             .UserAccountPasswordLastSet_Disabled_ReportLink = "",
             .lstUserAccountPasswordLastSet_Disabled = New List(Of PublicVariables.ClassUserAttributes)
         }
@@ -124,8 +124,8 @@ Public Function GetUserAccountPasswordLastSetInformation(
             .UserAccountPasswordLastSet_Enabled_ReportLink = "",
             .lstUserAccountPasswordLastSet_Enabled = New List(Of PublicVariables.ClassUserAttributes),
             .UserAccountPasswordLastSet_Disabled = 0,
-            .UserAccountPasswordLastSet_Disabled_Risk = datePeriodRiskLevelDescription.TestRiskLevel_Enabled,
-            .UserAccountPasswordLastSet_Disabled_RiskDescription = datePeriodRiskLevelDescription.TestRiskDescription_Enabled,
+            .UserAccountPasswordLastSet_Disabled_Risk = datePeriodRiskLevelDescription.TestRiskLevel_Disabled,
+            .UserAccountPasswordLastSet_Disabled_RiskDescription = datePeriodRiskLevelDescription.TestRiskDescription_Disabled,
             .UserAccountPasswordLastSet_Disabled_ReportLink = "",
             .lstUserAccountPasswordLastSet_Disabled = New List(Of PublicVariables.ClassUserAttributes)
         }
@@ -143,8 +143,8 @@ Public Function GetUserAccountPasswordLastSetInformation(
             .UserAccountPasswordLastSet_Enabled_ReportLink = "",
             .lstUserAccountPasswordLastSet_Enabled = New List(Of PublicVariables.ClassUserAttributes),
             .UserAccountPasswordLastSet_Disabled = 0,
-            .UserAccountPasswordLastSet_Disabled_Risk = datePeriodRiskLevelDescription.TestRiskLevel_Enabled,
-            .UserAccountPasswordLastSet_Disabled_RiskDescription = datePeriodRiskLevelDescription.TestRiskDescription_Enabled,
+            .UserAccountPasswordLastSet_Disabled_Risk = datePeriodRiskLevelDescription.TestRiskLevel_Disabled,
+            .UserAccountPasswordLastSet_Disabled_RiskDescription = datePeriodRiskLevelDescription.TestRiskDescription_Disabled,
             .UserAccountPasswordLastSet_Disabled_ReportLink = "",
             .lstUserAccountPasswordLastSet_Disabled = New List(Of PublicVariables.ClassUserAttributes)
         }
@@ -164,8 +164,8 @@ Public Function GetUserAccountPasswordLastSetInformation(
             .UserAccountPasswordLastSet_Enabled_ReportLink = "",
             .lstUserAccountPasswordLastSet_Enabled = New List(Of PublicVariables.ClassUserAttributes),
             .UserAccountPasswordLastSet_Disabled = 0,
-            .UserAccountPasswordLastSet_Disabled_Risk = datePeriodRiskLevelDescription.TestRiskLevel_Enabled,
-            .UserAccountPasswordLastSet_Disabled_RiskDescription = datePeriodRiskLevelDescription.TestRiskDescription_Enabled,
+            .UserAccountPasswordLastSet_Disabled_Risk = datePeriodRiskLevelDescription.TestRiskLevel_Disabled,
+            .UserAccountPasswordLastSet_Disabled_RiskDescription = datePeriodRiskLevelDescription.TestRiskDescription_Disabled,
             .UserAccountPasswordLastSet_Disabled_ReportLink = "",
             .lstUserAccountPasswordLastSet_Disabled = New List(Of PublicVariables.ClassUserAttributes)
         }
@@ -185,8 +185,8 @@ Public Function GetUserAccountPasswordLastSetInformation(
             .UserAccountPasswordLastSet_Enabled_ReportLink = "",
             .lstUserAccountPasswordLastSet_Enabled = New List(Of PublicVariables.ClassUserAttributes),
             .UserAccountPasswordLastSet_Disabled = 0,
-            .UserAccountPasswordLastSet_Disabled_Risk = datePeriodRiskLevelDescription.TestRiskLevel_Enabled,
-            .UserAccountPasswordLastSet_Disabled_RiskDescription = datePeriodRiskLevelDescription.TestRiskDescription_Enabled,
+            .UserAccountPasswordLastSet_Disabled_Risk = datePeriodRiskLevelDescription.TestRiskLevel_Disabled,
+            .UserAccountPasswordLastSet_Disabled_RiskDescription = datePeriodRiskLevelDescription.TestRiskDescription_Disabled,
             .UserAccountPasswordLastSet_Disabled_ReportLink = "",
             .lstUserAccountPasswordLastSet_Disabled = New List(Of PublicVariables.ClassUserAttributes)
         }
