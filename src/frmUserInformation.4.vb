@@ -210,8 +210,8 @@ Partial Public Class frmUserInformation
                                         ' 13/09/2017 ADD "Boolean" Parameter ==>> To Carry Out the Process Only on a Given Dataset 
                                         strGroupName = strAttribute.Substring(3, strAttribute.IndexOf(",") - 3)
                                         AddGroupToList(strGroupName, False, True)
-                                        strAttribute = strAttribute.Substring(strAttribute.IndexOf(";") + 1)
                                     End If
+                                    strAttribute = strAttribute.Substring(strAttribute.IndexOf(";") + 1)
                                 End While
                             Else
                                 ' 13/09/2017 ADD "Boolean" Parameter ==>> To Carry Out the Process Only on a Given Dataset 
