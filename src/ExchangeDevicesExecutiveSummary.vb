@@ -481,7 +481,7 @@ Module ExchangeDevicesExecutiveSummary
                     xlsxSDFile.SetCellValue(int_CurrentRow, 10, "Created")
                     xlsxSDFile.SetCellStyle(int_CurrentRow, 1, int_CurrentRow, 10, stHeaderTableCellStyle)
 
-                    lstClExchangeDeviceAttributes.Sort(Function(x, y) (x.MSExchDeviceType & " - " & x.DeviceUserName).CompareTo(y.MSExchDeviceType & " - " & y.DeviceUserName))
+                    lstClExchangeDeviceAttributes.Sort(Function(x, y) If(String.CompareOrdinal(x.MSExchDeviceType, y.MSExchDeviceType) <> 0, String.CompareOrdinal(x.MSExchDeviceType, y.MSExchDeviceType), String.Compare(x.DeviceUserName, y.DeviceUserName)))
                     int_CurrentRow = int_CurrentRow + 1
                     loopTotalCount = 0
                     sGroupValue = ""
