@@ -25,8 +25,8 @@ Partial Module UsersExecutiveSummary
                 .UserAccountUnfilledAttributes_Enabled_ReportLink = String.Empty,
                 .lstUserAccountUnfilledAttributes_Enabled = New List(Of ClassUserAttributes),
                 .UserAccountUnfilledAttributes_Disabled = 0,
-                .UserAccountUnfilledAttributes_Disabled_Risk = clTestRiskLevel.TestRiskLevel_Enabled,
-                .UserAccountUnfilledAttributes_Disabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Enabled,
+                .UserAccountUnfilledAttributes_Disabled_Risk = clTestRiskLevel.TestRiskLevel_Disabled,
+                .UserAccountUnfilledAttributes_Disabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Disabled,
                 .UserAccountUnfilledAttributes_Disabled_ReportLink = String.Empty,
                 .lstUserAccountUnfilledAttributes_Disabled = New List(Of ClassUserAttributes)
                 }
@@ -45,8 +45,8 @@ Partial Module UsersExecutiveSummary
                 .UserAccountUnfilledAttributes_Enabled_ReportLink = String.Empty,
                 .lstUserAccountUnfilledAttributes_Enabled = New List(Of ClassUserAttributes),
                 .UserAccountUnfilledAttributes_Disabled = 0,
-                .UserAccountUnfilledAttributes_Disabled_Risk = clTestRiskLevel.TestRiskLevel_Enabled,
-                .UserAccountUnfilledAttributes_Disabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Enabled,
+                .UserAccountUnfilledAttributes_Disabled_Risk = clTestRiskLevel.TestRiskLevel_Disabled,
+                .UserAccountUnfilledAttributes_Disabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Disabled,
                 .UserAccountUnfilledAttributes_Disabled_ReportLink = String.Empty,
                 .lstUserAccountUnfilledAttributes_Disabled = New List(Of ClassUserAttributes)
                 }
@@ -62,8 +62,8 @@ Partial Module UsersExecutiveSummary
                 .UserAccountUnfilledAttributes_Enabled_ReportLink = String.Empty,
                 .lstUserAccountUnfilledAttributes_Enabled = New List(Of ClassUserAttributes),
                 .UserAccountUnfilledAttributes_Disabled = 0,
-                .UserAccountUnfilledAttributes_Disabled_Risk = clTestRiskLevel.TestRiskLevel_Enabled,
-                .UserAccountUnfilledAttributes_Disabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Enabled,
+                .UserAccountUnfilledAttributes_Disabled_Risk = clTestRiskLevel.TestRiskLevel_Disabled,
+                .UserAccountUnfilledAttributes_Disabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Disabled,
                 .UserAccountUnfilledAttributes_Disabled_ReportLink = String.Empty,
                 .lstUserAccountUnfilledAttributes_Disabled = New List(Of ClassUserAttributes)
                 }
@@ -79,8 +79,8 @@ Partial Module UsersExecutiveSummary
                 .UserAccountUnfilledAttributes_Enabled_ReportLink = String.Empty,
                 .lstUserAccountUnfilledAttributes_Enabled = New List(Of ClassUserAttributes),
                 .UserAccountUnfilledAttributes_Disabled = 0,
-                .UserAccountUnfilledAttributes_Disabled_Risk = clTestRiskLevel.TestRiskLevel_Enabled,
-                .UserAccountUnfilledAttributes_Disabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Enabled,
+                .UserAccountUnfilledAttributes_Disabled_Risk = clTestRiskLevel.TestRiskLevel_Disabled,
+                .UserAccountUnfilledAttributes_Disabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Disabled,
                 .UserAccountUnfilledAttributes_Disabled_ReportLink = String.Empty,
                 .lstUserAccountUnfilledAttributes_Disabled = New List(Of ClassUserAttributes)
                 }
@@ -96,8 +96,8 @@ Partial Module UsersExecutiveSummary
                 .UserAccountUnfilledAttributes_Enabled_ReportLink = String.Empty,
                 .lstUserAccountUnfilledAttributes_Enabled = New List(Of ClassUserAttributes),
                 .UserAccountUnfilledAttributes_Disabled = 0,
-                .UserAccountUnfilledAttributes_Disabled_Risk = clTestRiskLevel.TestRiskLevel_Enabled,
-                .UserAccountUnfilledAttributes_Disabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Enabled,
+                .UserAccountUnfilledAttributes_Disabled_Risk = clTestRiskLevel.TestRiskLevel_Disabled,
+                .UserAccountUnfilledAttributes_Disabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Disabled,
                 .UserAccountUnfilledAttributes_Disabled_ReportLink = String.Empty,
                 .lstUserAccountUnfilledAttributes_Disabled = New List(Of ClassUserAttributes)
                 }
@@ -113,8 +113,8 @@ Partial Module UsersExecutiveSummary
                 .UserAccountUnfilledAttributes_Enabled_ReportLink = String.Empty,
                 .lstUserAccountUnfilledAttributes_Enabled = New List(Of ClassUserAttributes),
                 .UserAccountUnfilledAttributes_Disabled = 0,
-                .UserAccountUnfilledAttributes_Disabled_Risk = clTestRiskLevel.TestRiskLevel_Enabled,
-                .UserAccountUnfilledAttributes_Disabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Enabled,
+                .UserAccountUnfilledAttributes_Disabled_Risk = clTestRiskLevel.TestRiskLevel_Disabled,
+                .UserAccountUnfilledAttributes_Disabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Disabled,
                 .UserAccountUnfilledAttributes_Disabled_ReportLink = String.Empty,
                 .lstUserAccountUnfilledAttributes_Disabled = New List(Of ClassUserAttributes)
                 }
@@ -130,8 +130,8 @@ Partial Module UsersExecutiveSummary
                 .UserAccountUnfilledAttributes_Enabled_ReportLink = String.Empty,
                 .lstUserAccountUnfilledAttributes_Enabled = New List(Of ClassUserAttributes),
                 .UserAccountUnfilledAttributes_Disabled = 0,
-                .UserAccountUnfilledAttributes_Disabled_Risk = clTestRiskLevel.TestRiskLevel_Enabled,
-                .UserAccountUnfilledAttributes_Disabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Enabled,
+                .UserAccountUnfilledAttributes_Disabled_Risk = clTestRiskLevel.TestRiskLevel_Disabled,
+                .UserAccountUnfilledAttributes_Disabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Disabled,
                 .UserAccountUnfilledAttributes_Disabled_ReportLink = String.Empty,
                 .lstUserAccountUnfilledAttributes_Disabled = New List(Of ClassUserAttributes)
                 }
@@ -147,8 +147,8 @@ Partial Module UsersExecutiveSummary
                 .UserAccountUnfilledAttributes_Enabled_ReportLink = String.Empty,
                 .lstUserAccountUnfilledAttributes_Enabled = New List(Of ClassUserAttributes),
                 .UserAccountUnfilledAttributes_Disabled = 0,
-                .UserAccountUnfilledAttributes_Disabled_Risk = clTestRiskLevel.TestRiskLevel_Enabled,
-                .UserAccountUnfilledAttributes_Disabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Enabled,
+                .UserAccountUnfilledAttributes_Disabled_Risk = clTestRiskLevel.TestRiskLevel_Disabled,
+                .UserAccountUnfilledAttributes_Disabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Disabled,
                 .UserAccountUnfilledAttributes_Disabled_ReportLink = String.Empty,
                 .lstUserAccountUnfilledAttributes_Disabled = New List(Of ClassUserAttributes)
                 }
@@ -164,8 +164,8 @@ Partial Module UsersExecutiveSummary
                 .UserAccountUnfilledAttributes_Enabled_ReportLink = String.Empty,
                 .lstUserAccountUnfilledAttributes_Enabled = New List(Of ClassUserAttributes),
                 .UserAccountUnfilledAttributes_Disabled = 0,
-                .UserAccountUnfilledAttributes_Disabled_Risk = clTestRiskLevel.TestRiskLevel_Enabled,
-                .UserAccountUnfilledAttributes_Disabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Enabled,
+                .UserAccountUnfilledAttributes_Disabled_Risk = clTestRiskLevel.TestRiskLevel_Disabled,
+                .UserAccountUnfilledAttributes_Disabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Disabled,
                 .UserAccountUnfilledAttributes_Disabled_ReportLink = String.Empty,
                 .lstUserAccountUnfilledAttributes_Disabled = New List(Of ClassUserAttributes)
                 }
@@ -181,8 +181,8 @@ Partial Module UsersExecutiveSummary
                 .UserAccountUnfilledAttributes_Enabled_ReportLink = String.Empty,
                 .lstUserAccountUnfilledAttributes_Enabled = New List(Of ClassUserAttributes),
                 .UserAccountUnfilledAttributes_Disabled = 0,
-                .UserAccountUnfilledAttributes_Disabled_Risk = clTestRiskLevel.TestRiskLevel_Enabled,
-                .UserAccountUnfilledAttributes_Disabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Enabled,
+                .UserAccountUnfilledAttributes_Disabled_Risk = clTestRiskLevel.TestRiskLevel_Disabled,
+                .UserAccountUnfilledAttributes_Disabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Disabled,
                 .UserAccountUnfilledAttributes_Disabled_ReportLink = String.Empty,
                 .lstUserAccountUnfilledAttributes_Disabled = New List(Of ClassUserAttributes)
                 }
@@ -198,8 +198,8 @@ Partial Module UsersExecutiveSummary
                 .UserAccountUnfilledAttributes_Enabled_ReportLink = String.Empty,
                 .lstUserAccountUnfilledAttributes_Enabled = New List(Of ClassUserAttributes),
                 .UserAccountUnfilledAttributes_Disabled = 0,
-                .UserAccountUnfilledAttributes_Disabled_Risk = clTestRiskLevel.TestRiskLevel_Enabled,
-                .UserAccountUnfilledAttributes_Disabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Enabled,
+                .UserAccountUnfilledAttributes_Disabled_Risk = clTestRiskLevel.TestRiskLevel_Disabled,
+                .UserAccountUnfilledAttributes_Disabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Disabled,
                 .UserAccountUnfilledAttributes_Disabled_ReportLink = String.Empty,
                 .lstUserAccountUnfilledAttributes_Disabled = New List(Of ClassUserAttributes)
                 }

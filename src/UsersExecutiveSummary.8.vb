@@ -493,8 +493,8 @@ Module UsersExecutiveSummary
                 .UserAccountLogOnHours_Enabled_ReportLink = "",
                 .lstUserAccountLogOnHours_Enabled = New List(Of ClassUserAttributes),
                 .UserAccountLogOnHours_Disabled = 0,
-                .UserAccountLogOnHours_Disabled_Risk = TestRiskLevel.TestRiskLevel_Enabled,
-                .UserAccountLogOnHours_Disabled_RiskDescription = TestRiskLevel.TestRiskDescription_Enabled,
+                .UserAccountLogOnHours_Disabled_Risk = TestRiskLevel.TestRiskLevel_Disabled,
+                .UserAccountLogOnHours_Disabled_RiskDescription = TestRiskLevel.TestRiskDescription_Disabled,
                 .UserAccountLogOnHours_Disabled_ReportLink = "",
                 .lstUserAccountLogOnHours_Disabled = New List(Of ClassUserAttributes)
             }
@@ -510,8 +510,8 @@ Module UsersExecutiveSummary
                 .UserAccountLogOnHours_Enabled_ReportLink = "",
                 .lstUserAccountLogOnHours_Enabled = New List(Of ClassUserAttributes),
                 .UserAccountLogOnHours_Disabled = 0,
-                .UserAccountLogOnHours_Disabled_Risk = TestRiskLevel.TestRiskLevel_Enabled,
-                .UserAccountLogOnHours_Disabled_RiskDescription = TestRiskLevel.TestRiskDescription_Enabled,
+                .UserAccountLogOnHours_Disabled_Risk = TestRiskLevel.TestRiskLevel_Disabled,
+                .UserAccountLogOnHours_Disabled_RiskDescription = TestRiskLevel.TestRiskDescription_Disabled,
                 .UserAccountLogOnHours_Disabled_ReportLink = "",
                 .lstUserAccountLogOnHours_Disabled = New List(Of ClassUserAttributes)
             }
@@ -527,8 +527,8 @@ Module UsersExecutiveSummary
                 .UserAccountLogOnHours_Enabled_ReportLink = "",
                 .lstUserAccountLogOnHours_Enabled = New List(Of ClassUserAttributes),
                 .UserAccountLogOnHours_Disabled = 0,
-                .UserAccountLogOnHours_Disabled_Risk = TestRiskLevel.TestRiskLevel_Enabled,
-                .UserAccountLogOnHours_Disabled_RiskDescription = TestRiskLevel.TestRiskDescription_Enabled,
+                .UserAccountLogOnHours_Disabled_Risk = TestRiskLevel.TestRiskLevel_Disabled,
+                .UserAccountLogOnHours_Disabled_RiskDescription = TestRiskLevel.TestRiskDescription_Disabled,
                 .UserAccountLogOnHours_Disabled_ReportLink = "",
                 .lstUserAccountLogOnHours_Disabled = New List(Of ClassUserAttributes)
             }

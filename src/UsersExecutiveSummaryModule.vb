@@ -37,7 +37,7 @@ Partial Module UsersExecutiveSummary
             {.UserAccountPasswordExpires_PasswordExpires = True,
             .UserAccountPasswordExpires_ExpirationDateSet = True, .UserAccountPasswordExpires_Period = "", .UserAccountPasswordExpires_Description = "Password Set To Expire - Expiration Date Set",
             .UserAccountPasswordExpires_Enabled = 0, .UserAccountPasswordExpires_Enabled_Risk = clTestRiskLevel.TestRiskLevel_Enabled, .UserAccountPasswordExpires_Enabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Enabled, .UserAccountPasswordExpires_Enabled_ReportLink = "", .lstUserAccountPasswordExpires_Enabled = New List(Of PublicVariables.ClassUserAttributes),
-            .UserAccountPasswordExpires_Disabled = 0, .UserAccountPasswordExpires_Disabled_Risk = clTestRiskLevel.TestRiskLevel_Enabled, .UserAccountPasswordExpires_Disabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Enabled, .UserAccountPasswordExpires_Disabled_ReportLink = "", .lstUserAccountPasswordExpires_Disabled = New List(Of PublicVariables.ClassUserAttributes)}
+            .UserAccountPasswordExpires_Disabled = 0, .UserAccountPasswordExpires_Disabled_Risk = clTestRiskLevel.TestRiskLevel_Disabled, .UserAccountPasswordExpires_Disabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Disabled, .UserAccountPasswordExpires_Disabled_ReportLink = "", .lstUserAccountPasswordExpires_Disabled = New List(Of PublicVariables.ClassUserAttributes)}
             GetUserAccountPasswordExpiresInformation.Add(clUserAccountPasswordExpires)
 
             clTestRiskLevel = GetTestRiskLevel("USER", "PwdExpireDateNotSet", "")
@@ -45,7 +45,7 @@ Partial Module UsersExecutiveSummary
                 {.UserAccountPasswordExpires_PasswordExpires = True,
                 .UserAccountPasswordExpires_ExpirationDateSet = False, .UserAccountPasswordExpires_Period = "", .UserAccountPasswordExpires_Description = "Password Set To Expire - Expiration Date Not Set",
                 .UserAccountPasswordExpires_Enabled = 0, .UserAccountPasswordExpires_Enabled_Risk = clTestRiskLevel.TestRiskLevel_Enabled, .UserAccountPasswordExpires_Enabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Enabled, .UserAccountPasswordExpires_Enabled_ReportLink = "", .lstUserAccountPasswordExpires_Enabled = New List(Of PublicVariables.ClassUserAttributes),
-                .UserAccountPasswordExpires_Disabled = 0, .UserAccountPasswordExpires_Disabled_Risk = clTestRiskLevel.TestRiskLevel_Enabled, .UserAccountPasswordExpires_Disabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Enabled, .UserAccountPasswordExpires_Disabled_ReportLink = "", .lstUserAccountPasswordExpires_Disabled = New List(Of PublicVariables.ClassUserAttributes)}
+                .UserAccountPasswordExpires_Disabled = 0, .UserAccountPasswordExpires_Disabled_Risk = clTestRiskLevel.TestRiskLevel_Disabled, .UserAccountPasswordExpires_Disabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Disabled, .UserAccountPasswordExpires_Disabled_ReportLink = "", .lstUserAccountPasswordExpires_Disabled = New List(Of PublicVariables.ClassUserAttributes)}
             GetUserAccountPasswordExpiresInformation.Add(clUserAccountPasswordExpires)
 
             clTestRiskLevel = GetTestRiskLevel("USER", "PwdExpireFlagSetToNotExpire", "")
@@ -53,7 +53,7 @@ Partial Module UsersExecutiveSummary
                 {.UserAccountPasswordExpires_PasswordExpires = False,
                 .UserAccountPasswordExpires_ExpirationDateSet = False, .UserAccountPasswordExpires_Period = "", .UserAccountPasswordExpires_Description = "Password Set To Not Expire",
                 .UserAccountPasswordExpires_Enabled = 0, .UserAccountPasswordExpires_Enabled_Risk = clTestRiskLevel.TestRiskLevel_Enabled, .UserAccountPasswordExpires_Enabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Enabled, .UserAccountPasswordExpires_Enabled_ReportLink = "", .lstUserAccountPasswordExpires_Enabled = New List(Of PublicVariables.ClassUserAttributes),
-                .UserAccountPasswordExpires_Disabled = 0, .UserAccountPasswordExpires_Disabled_Risk = clTestRiskLevel.TestRiskLevel_Enabled, .UserAccountPasswordExpires_Disabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Enabled, .UserAccountPasswordExpires_Disabled_ReportLink = "", .lstUserAccountPasswordExpires_Disabled = New List(Of PublicVariables.ClassUserAttributes)}
+                .UserAccountPasswordExpires_Disabled = 0, .UserAccountPasswordExpires_Disabled_Risk = clTestRiskLevel.TestRiskLevel_Disabled, .UserAccountPasswordExpires_Disabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Disabled, .UserAccountPasswordExpires_Disabled_ReportLink = "", .lstUserAccountPasswordExpires_Disabled = New List(Of PublicVariables.ClassUserAttributes)}
             GetUserAccountPasswordExpiresInformation.Add(clUserAccountPasswordExpires)
 
             ' The Period strings of the eight range buckets must match the labels set in the
@@ -64,7 +64,7 @@ Partial Module UsersExecutiveSummary
                 {.UserAccountPasswordExpires_PasswordExpires = True,
                 .UserAccountPasswordExpires_ExpirationDateSet = True, .UserAccountPasswordExpires_Period = "<= 1", .UserAccountPasswordExpires_Description = "Password Expires In - <= 1 day",
                 .UserAccountPasswordExpires_Enabled = 0, .UserAccountPasswordExpires_Enabled_Risk = clTestRiskLevel.TestRiskLevel_Enabled, .UserAccountPasswordExpires_Enabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Enabled, .UserAccountPasswordExpires_Enabled_ReportLink = "", .lstUserAccountPasswordExpires_Enabled = New List(Of PublicVariables.ClassUserAttributes),
-                .UserAccountPasswordExpires_Disabled = 0, .UserAccountPasswordExpires_Disabled_Risk = clTestRiskLevel.TestRiskLevel_Enabled, .UserAccountPasswordExpires_Disabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Enabled, .UserAccountPasswordExpires_Disabled_ReportLink = "", .lstUserAccountPasswordExpires_Disabled = New List(Of PublicVariables.ClassUserAttributes)}
+                .UserAccountPasswordExpires_Disabled = 0, .UserAccountPasswordExpires_Disabled_Risk = clTestRiskLevel.TestRiskLevel_Disabled, .UserAccountPasswordExpires_Disabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Disabled, .UserAccountPasswordExpires_Disabled_ReportLink = "", .lstUserAccountPasswordExpires_Disabled = New List(Of PublicVariables.ClassUserAttributes)}
             GetUserAccountPasswordExpiresInformation.Add(clUserAccountPasswordExpires)
 
             clTestRiskLevel = GetTestRiskLevel("USER", "PwdWillExpireMore1DayLessEq7Days", "")
@@ -72,7 +72,7 @@ Partial Module UsersExecutiveSummary
                 {.UserAccountPasswordExpires_PasswordExpires = True,
                 .UserAccountPasswordExpires_ExpirationDateSet = True, .UserAccountPasswordExpires_Period = "<= 7", .UserAccountPasswordExpires_Description = "Password Expires In - > 1 day and <= 7 days",
                 .UserAccountPasswordExpires_Enabled = 0, .UserAccountPasswordExpires_Enabled_Risk = clTestRiskLevel.TestRiskLevel_Enabled, .UserAccountPasswordExpires_Enabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Enabled, .UserAccountPasswordExpires_Enabled_ReportLink = "", .lstUserAccountPasswordExpires_Enabled = New List(Of PublicVariables.ClassUserAttributes),
-                .UserAccountPasswordExpires_Disabled = 0, .UserAccountPasswordExpires_Disabled_Risk = clTestRiskLevel.TestRiskLevel_Enabled, .UserAccountPasswordExpires_Disabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Enabled, .UserAccountPasswordExpires_Disabled_ReportLink = "", .lstUserAccountPasswordExpires_Disabled = New List(Of PublicVariables.ClassUserAttributes)}
+                .UserAccountPasswordExpires_Disabled = 0, .UserAccountPasswordExpires_Disabled_Risk = clTestRiskLevel.TestRiskLevel_Disabled, .UserAccountPasswordExpires_Disabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Disabled, .UserAccountPasswordExpires_Disabled_ReportLink = "", .lstUserAccountPasswordExpires_Disabled = New List(Of PublicVariables.ClassUserAttributes)}
             GetUserAccountPasswordExpiresInformation.Add(clUserAccountPasswordExpires)
 
             clTestRiskLevel = GetTestRiskLevel("USER", "PwdWillExpireMore7DaysLessEq30Days", "")
@@ -80,7 +80,7 @@ Partial Module UsersExecutiveSummary
                 {.UserAccountPasswordExpires_PasswordExpires = True,
                 .UserAccountPasswordExpires_ExpirationDateSet = True, .UserAccountPasswordExpires_Period = "<= 30", .UserAccountPasswordExpires_Description = "Password Expires In - > 7 day and <= 30 days",
                 .UserAccountPasswordExpires_Enabled = 0, .UserAccountPasswordExpires_Enabled_Risk = clTestRiskLevel.TestRiskLevel_Enabled, .UserAccountPasswordExpires_Enabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Enabled, .UserAccountPasswordExpires_Enabled_ReportLink = "", .lstUserAccountPasswordExpires_Enabled = New List(Of PublicVariables.ClassUserAttributes),
-                .UserAccountPasswordExpires_Disabled = 0, .UserAccountPasswordExpires_Disabled_Risk = clTestRiskLevel.TestRiskLevel_Enabled, .UserAccountPasswordExpires_Disabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Enabled, .UserAccountPasswordExpires_Disabled_ReportLink = "", .lstUserAccountPasswordExpires_Disabled = New List(Of PublicVariables.ClassUserAttributes)}
+                .UserAccountPasswordExpires_Disabled = 0, .UserAccountPasswordExpires_Disabled_Risk = clTestRiskLevel.TestRiskLevel_Disabled, .UserAccountPasswordExpires_Disabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Disabled, .UserAccountPasswordExpires_Disabled_ReportLink = "", .lstUserAccountPasswordExpires_Disabled = New List(Of PublicVariables.ClassUserAttributes)}
             GetUserAccountPasswordExpiresInformation.Add(clUserAccountPasswordExpires)
 
             clTestRiskLevel = GetTestRiskLevel("USER", "PwdWillExpireMore30Days", "")
@@ -88,7 +88,7 @@ Partial Module UsersExecutiveSummary
                 {.UserAccountPasswordExpires_PasswordExpires = True,
                 .UserAccountPasswordExpires_ExpirationDateSet = True, .UserAccountPasswordExpires_Period = "> 30", .UserAccountPasswordExpires_Description = "Password Expires In - > 30 days",
                 .UserAccountPasswordExpires_Enabled = 0, .UserAccountPasswordExpires_Enabled_Risk = clTestRiskLevel.TestRiskLevel_Enabled, .UserAccountPasswordExpires_Enabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Enabled, .UserAccountPasswordExpires_Enabled_ReportLink = "", .lstUserAccountPasswordExpires_Enabled = New List(Of PublicVariables.ClassUserAttributes),
-                .UserAccountPasswordExpires_Disabled = 0, .UserAccountPasswordExpires_Disabled_Risk = clTestRiskLevel.TestRiskLevel_Enabled, .UserAccountPasswordExpires_Disabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Enabled, .UserAccountPasswordExpires_Disabled_ReportLink = "", .lstUserAccountPasswordExpires_Disabled = New List(Of PublicVariables.ClassUserAttributes)}
+                .UserAccountPasswordExpires_Disabled = 0, .UserAccountPasswordExpires_Disabled_Risk = clTestRiskLevel.TestRiskLevel_Disabled, .UserAccountPasswordExpires_Disabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Disabled, .UserAccountPasswordExpires_Disabled_ReportLink = "", .lstUserAccountPasswordExpires_Disabled = New List(Of PublicVariables.ClassUserAttributes)}
             GetUserAccountPasswordExpiresInformation.Add(clUserAccountPasswordExpires)
 
             ' Each range label is the Case condition that selects it, not the day range in the
@@ -98,7 +98,7 @@ Partial Module UsersExecutiveSummary
             {.UserAccountPasswordExpires_PasswordExpires = True,
             .UserAccountPasswordExpires_ExpirationDateSet = True, .UserAccountPasswordExpires_Period = "<= 0", .UserAccountPasswordExpires_Description = "Password Expired - <= 1 day",
             .UserAccountPasswordExpires_Enabled = 0, .UserAccountPasswordExpires_Enabled_Risk = clTestRiskLevel.TestRiskLevel_Enabled, .UserAccountPasswordExpires_Enabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Enabled, .UserAccountPasswordExpires_Enabled_ReportLink = "", .lstUserAccountPasswordExpires_Enabled = New List(Of PublicVariables.ClassUserAttributes),
-            .UserAccountPasswordExpires_Disabled = 0, .UserAccountPasswordExpires_Disabled_Risk = clTestRiskLevel.TestRiskLevel_Enabled, .UserAccountPasswordExpires_Disabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Enabled, .UserAccountPasswordExpires_Disabled_ReportLink = "", .lstUserAccountPasswordExpires_Disabled = New List(Of PublicVariables.ClassUserAttributes)}
+            .UserAccountPasswordExpires_Disabled = 0, .UserAccountPasswordExpires_Disabled_Risk = clTestRiskLevel.TestRiskLevel_Disabled, .UserAccountPasswordExpires_Disabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Disabled, .UserAccountPasswordExpires_Disabled_ReportLink = "", .lstUserAccountPasswordExpires_Disabled = New List(Of PublicVariables.ClassUserAttributes)}
             GetUserAccountPasswordExpiresInformation.Add(clUserAccountPasswordExpires)
 
             clTestRiskLevel = GetTestRiskLevel("USER", "PwdExpiredMore1DayLessEq7Days", "")
@@ -106,7 +106,7 @@ Partial Module UsersExecutiveSummary
                 {.UserAccountPasswordExpires_PasswordExpires = True,
                 .UserAccountPasswordExpires_ExpirationDateSet = True, .UserAccountPasswordExpires_Period = "< -1", .UserAccountPasswordExpires_Description = "Password Expired - > 1 day and <= 7 days",
                 .UserAccountPasswordExpires_Enabled = 0, .UserAccountPasswordExpires_Enabled_Risk = clTestRiskLevel.TestRiskLevel_Enabled, .UserAccountPasswordExpires_Enabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Enabled, .UserAccountPasswordExpires_Enabled_ReportLink = "", .lstUserAccountPasswordExpires_Enabled = New List(Of PublicVariables.ClassUserAttributes),
-                .UserAccountPasswordExpires_Disabled = 0, .UserAccountPasswordExpires_Disabled_Risk = clTestRiskLevel.TestRiskLevel_Enabled, .UserAccountPasswordExpires_Disabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Enabled, .UserAccountPasswordExpires_Disabled_ReportLink = "", .lstUserAccountPasswordExpires_Disabled = New List(Of PublicVariables.ClassUserAttributes)}
+                .UserAccountPasswordExpires_Disabled = 0, .UserAccountPasswordExpires_Disabled_Risk = clTestRiskLevel.TestRiskLevel_Disabled, .UserAccountPasswordExpires_Disabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Disabled, .UserAccountPasswordExpires_Disabled_ReportLink = "", .lstUserAccountPasswordExpires_Disabled = New List(Of PublicVariables.ClassUserAttributes)}
             GetUserAccountPasswordExpiresInformation.Add(clUserAccountPasswordExpires)
 
             clTestRiskLevel = GetTestRiskLevel("USER", "PwdExpiredMore7DaysLessEq30Days", "")
@@ -114,7 +114,7 @@ Partial Module UsersExecutiveSummary
                 {.UserAccountPasswordExpires_PasswordExpires = True,
                 .UserAccountPasswordExpires_ExpirationDateSet = True, .UserAccountPasswordExpires_Period = "< -7", .UserAccountPasswordExpires_Description = "Password Expired - > 7 days and <= 30 days",
                 .UserAccountPasswordExpires_Enabled = 0, .UserAccountPasswordExpires_Enabled_Risk = clTestRiskLevel.TestRiskLevel_Enabled, .UserAccountPasswordExpires_Enabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Enabled, .UserAccountPasswordExpires_Enabled_ReportLink = "", .lstUserAccountPasswordExpires_Enabled = New List(Of PublicVariables.ClassUserAttributes),
-                .UserAccountPasswordExpires_Disabled = 0, .UserAccountPasswordExpires_Disabled_Risk = clTestRiskLevel.TestRiskLevel_Enabled, .UserAccountPasswordExpires_Disabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Enabled, .UserAccountPasswordExpires_Disabled_ReportLink = "", .lstUserAccountPasswordExpires_Disabled = New List(Of PublicVariables.ClassUserAttributes)}
+                .UserAccountPasswordExpires_Disabled = 0, .UserAccountPasswordExpires_Disabled_Risk = clTestRiskLevel.TestRiskLevel_Disabled, .UserAccountPasswordExpires_Disabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Disabled, .UserAccountPasswordExpires_Disabled_ReportLink = "", .lstUserAccountPasswordExpires_Disabled = New List(Of PublicVariables.ClassUserAttributes)}
             GetUserAccountPasswordExpiresInformation.Add(clUserAccountPasswordExpires)
 
             clTestRiskLevel = GetTestRiskLevel("USER", "PwdExpiredMore30Days", "")
@@ -122,7 +122,7 @@ Partial Module UsersExecutiveSummary
                 {.UserAccountPasswordExpires_PasswordExpires = True,
                 .UserAccountPasswordExpires_ExpirationDateSet = True, .UserAccountPasswordExpires_Period = "< -30", .UserAccountPasswordExpires_Description = "Password Expired - > 30 days",
                 .UserAccountPasswordExpires_Enabled = 0, .UserAccountPasswordExpires_Enabled_Risk = clTestRiskLevel.TestRiskLevel_Enabled, .UserAccountPasswordExpires_Enabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Enabled, .UserAccountPasswordExpires_Enabled_ReportLink = "", .lstUserAccountPasswordExpires_Enabled = New List(Of PublicVariables.ClassUserAttributes),
-                .UserAccountPasswordExpires_Disabled = 0, .UserAccountPasswordExpires_Disabled_Risk = clTestRiskLevel.TestRiskLevel_Enabled, .UserAccountPasswordExpires_Disabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Enabled, .UserAccountPasswordExpires_Disabled_ReportLink = "", .lstUserAccountPasswordExpires_Disabled = New List(Of PublicVariables.ClassUserAttributes)}
+                .UserAccountPasswordExpires_Disabled = 0, .UserAccountPasswordExpires_Disabled_Risk = clTestRiskLevel.TestRiskLevel_Disabled, .UserAccountPasswordExpires_Disabled_RiskDescription = clTestRiskLevel.TestRiskDescription_Disabled, .UserAccountPasswordExpires_Disabled_ReportLink = "", .lstUserAccountPasswordExpires_Disabled = New List(Of PublicVariables.ClassUserAttributes)}
             GetUserAccountPasswordExpiresInformation.Add(clUserAccountPasswordExpires)
 
             Dim strTestType As String = ""
