@@ -84,6 +84,12 @@ Public Class ReportTests
             Dim strTitle As String = If(strTest = "NotDefined", "LogOn Hours - Not Defined", "LogOn Hours - Restricted")
             Assert.Equal(QueryScalar("SELECT TestRiskLevel_Enabled FROM ClassAttributeRiskLevel WHERE TestName = '" & strTest & "';").ToString, dicCells("Users!B" & RowsWith(dicCells, "Users", "A", strTitle).First()))
         Next
+        ' The disabled accounts' row of a finding takes the disabled description.
+        Assert.Equal(QueryScalar("SELECT TestRiskDescription_Disable FROM ClassAttributeRiskLevel WHERE TestName = 'BadPwdTmLessEq1Day';").ToString, dicCells("Users!D" & RowsWith(dicCells, "Users", "A", "Failed LogOn Attempts - <= 1 day").Last()))
+        ' An account that expires in three days counts in its range, not as never expiring.
+        Assert.Equal("1", dicCells("Users!C" & RowsWith(dicCells, "Users", "A", "Account Expires In - > 1 day And <= 7 days").Single()))
+        ' With no trusts, the domain controller still stands under its own headers.
+        Assert.Equal("dc1.corp.example.test", dicCells("Forest!B" & (CInt(RowsWith(dicCells, "Forest", "A", " - Domain Controllers").Single()) + 1)))
 
         ' The locked account counts and is listed as locked, not as unlocked.
         Assert.Equal("1", dicCells("Users!C" & RowsWith(dicCells, "Users", "A", "Locked Accounts").Single()))
