@@ -320,4 +320,20 @@ Public Class UsersTests
         Assert.Equal(-864000000000L, ConvertADPropertyToLong(New LargeValue With {.HighPart = CInt(-864000000000L >> 32), .LowPart = BitConverter.ToInt32(BitConverter.GetBytes(-864000000000L), 0)}))
     End Sub
 
+    <Fact>
+    Public Sub UsersScreenOfAnEmptyInventoryGivesTheMainWindowBackItsButtons()
+        StartWithNewDatabase()
+        LogIn("Secret1!", "Secret1!")
+        Dim lstCaptions As New List(Of String)
+
+        Using tmrAnswer As New Timer With {.Interval = 100}
+            AddHandler tmrAnswer.Tick, Sub() AnswerMessageBoxes(lstCaptions)
+            tmrAnswer.Start()
+            OpenScreen(Of FrmUsersTestResults)(Function(f) f.BtnUsersTestResults).Close()
+        End Using
+
+        Assert.Single(lstCaptions)
+        Assert.True(MainWindow().BtnStartInventory.Enabled AndAlso MainWindow().BtnUsersTestResults.Enabled)
+    End Sub
+
 End Class
