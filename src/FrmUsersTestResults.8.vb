@@ -161,7 +161,7 @@ Partial Public Class FrmUsersTestResults
                             PutInfoInLV(objClUserAttributes, intUsersCounter)
                         End If
                     Next
-                Case "01.06.01.01.01"  '*** Number of Enabled AD User Accounts Without e-mail ... 
+                Case "01.06.01.01.01"  '*** Number of Enabled AD User Accounts with Mailbox ... 
                     PrepareResultsLV()
                     For Each objClUserAttributes As ClassUserAttributes In lstClUserAttributes
                         If objClUserAttributes.MAIL.Length > 0 AndAlso
@@ -170,7 +170,7 @@ Partial Public Class FrmUsersTestResults
                             PutInfoInLV(objClUserAttributes, intUsersCounter)
                         End If
                     Next
-                Case "01.06.01.02.01"  '*** Number of Disabled AD User Accounts Without e-mail ... 
+                Case "01.06.01.02.01"  '*** Number of Disabled AD User Accounts with Mailbox ... 
                     PrepareResultsLV()
                     For Each objClUserAttributes As ClassUserAttributes In lstClUserAttributes
                         If objClUserAttributes.MAIL.Length > 0 AndAlso
