@@ -1353,8 +1353,9 @@ Module ADFunctions
                         ' negating the string gives a positive tick count. Example:
                         ' "-36288000000000" becomes 36288000000000, which is 42 days at
                         ' 864000000000 ticks per day. lngMaxPwdAge is module-level, so users read
-                        ' before any domainDNS object use whatever value it held before.
-                        lngMaxPwdAge = CLng(strPropertyValue * -1)
+                        ' before any domainDNS object use whatever value it held before. Passwords
+                        ' that never expire hold the lowest Long, which has no positive and gives 0.
+                        lngMaxPwdAge = If(CLng(strPropertyValue) = Long.MinValue, 0, CLng(strPropertyValue * -1))
                     End If
 
                     ' pwdLastSet is a Unit64Long Data Type that cannot be converted to a .Net Value - This is need to calculate the Password Expiration Date

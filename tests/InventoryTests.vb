@@ -43,6 +43,34 @@ Public Class InventoryTests
     End Sub
 
     <Fact>
+    Public Sub DomainWhosePasswordsNeverExpireIsStoredWhole()
+        ' A domain whose passwords never expire holds the lowest Long in maxPwdAge.
+        Dim SetMaxPwdAge = Sub(strValue As String)
+                               Dim psiModify As New ProcessStartInfo("ldapmodify", "-x -H ldap://" & Environment.GetEnvironmentVariable("AD_DC_SERVER") &
+                                                                     " -D " & Environment.GetEnvironmentVariable("AD_DC_USER") & "@" & Environment.GetEnvironmentVariable("AD_DC_DOMAIN") &
+                                                                     " -w " & Environment.GetEnvironmentVariable("AD_DC_PASSWORD")) With {.UseShellExecute = False, .RedirectStandardInput = True}
+                               Using prcModify As Process = Process.Start(psiModify)
+                                   prcModify.StandardInput.Write("dn: DC=corp,DC=example,DC=test" & vbLf & "changetype: modify" & vbLf & "replace: maxPwdAge" & vbLf & "maxPwdAge: " & strValue & vbLf)
+                                   prcModify.StandardInput.Close()
+                                   prcModify.WaitForExit()
+                               End Using
+                           End Sub
+        SetMaxPwdAge("-9223372036854775808")
+        Try
+            StartWithNewDatabase()
+            LogIn("Secret1!", "Secret1!")
+            SetDCLogon(Environment.GetEnvironmentVariable("AD_DC_PASSWORD"))
+            Assert.True(ExecuteInventory(True))
+            ' The attributes read after maxPwdAge are stored too.
+            Assert.Matches("^S-1-5-21-\d+-\d+-\d+$", QueryScalar("SELECT AV.Value FROM ADObject O INNER JOIN ADObjectAttribute A ON (O.IDAdObject = A.IDAdObject) " &
+                                                             "INNER JOIN AttributeName AN ON (A.IDName = AN.IDName) INNER JOIN AttributeValue AV ON (A.IDValue = AV.IDValue) " &
+                                                             "WHERE UPPER(O.Name) = 'DC=CORP' AND AN.Name = 'objectSid';"))
+        Finally
+            SetMaxPwdAge("-36288000000000")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub UnlicensedInventoryKeepsTheTrialLimitPerKind()
         StartWithInventory()
         ' The domain holds more groups than the limit; users stay below it.
