@@ -36,9 +36,9 @@ Partial Module CreateTables
 
             If TableExists = True Then
                 ' The transaction is opened only after the table is known to exist, so a missing
-                ' table never leaves one open. This method ends it only through the commit after
-                ' the last insert. If any insert throws, control goes straight to the Catch, and
-                ' this method issues neither a commit nor a rollback.
+                ' table never leaves one open. This method ends it through the commit after the
+                ' last insert. If any insert throws, control goes straight to the Catch, which
+                ' rolls the transaction back.
                 ActivateBDBeginTRansaction()
 
                 ' Every value is written into the SQL text as a single-quoted literal rather than
@@ -634,6 +634,7 @@ Partial Module CreateTables
             ' GetCurrentMethod().Name yields this method's own name, so the log entry identifies
             ' the routine without a hard-coded string. Renaming the method changes what the log
             ' shows. The exception ends here and is not passed on to the caller.
+            If TableExists Then ExecuteBDRollBackTRansaction()
             InsertErrorLog(System.Reflection.MethodBase.GetCurrentMethod().Name, "Procedure", ex)
         End Try
 

@@ -237,6 +237,7 @@ Partial Module CreateTables
             ' The exception is logged under the method name "InicializeTWellKnownSIDs" with the
             ' tag "Procedure" and is not rethrown. As a result, the caller cannot tell a failed
             ' seed from a successful one or from a missing table.
+            If tableExistbool Then ExecuteBDRollBackTRansaction()
             InsertErrorLog(System.Reflection.MethodBase.GetCurrentMethod().Name, "Procedure", ex)
         End Try
     End Sub

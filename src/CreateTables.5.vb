@@ -420,6 +420,7 @@ Partial Module CreateTables
             ' ("InicializeTKnownSPNs"), with the category text "Procedure". The catch covers the
             ' existence query as well as every insert. The caller therefore gets no exception in
             ' either case and cannot tell from the call whether rows were written.
+            If TableAlreadyExists Then ExecuteBDRollBackTRansaction()
             InsertErrorLog(System.Reflection.MethodBase.GetCurrentMethod.Name, "Procedure", ex)
         End Try
     End Sub

@@ -235,8 +235,8 @@ Partial Module CreateTables
             sqlReader = Nothing
         Catch ex As Exception
             ' Errors are logged under this method's name and are not rethrown. The caller gets no
-            ' sign that seeding failed and may go on with a partly filled table or with none of
-            ' these rows.
+            ' sign that seeding failed and may go on with none of these rows.
+            If bolTableExists Then ExecuteBDRollBackTRansaction()
             InsertErrorLog(MethodBase.GetCurrentMethod.Name, "Procedure", ex)
         Finally
             If sqlReader IsNot Nothing Then sqlReader.Close()

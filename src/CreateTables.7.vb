@@ -8,10 +8,10 @@ Partial Module CreateTables
     ''' </summary>
     Sub InicializeTClassAttributeRiskLevel()
 
+        Dim tableFound As Boolean = False
         Try
 
             Dim sqliteReader As Microsoft.Data.Sqlite.SqliteDataReader
-            Dim tableFound As Boolean = False
 
             ' The name is matched against sqlite_master with SQLite's default case-sensitive text
             ' comparison, so the table is found only if it was created with exactly this spelling
@@ -262,7 +262,7 @@ Partial Module CreateTables
 
                 ' This is reached only when every insert above has returned. If any insert throws,
                 ' control passes straight to the Catch and this call is skipped, so rows written
-                ' before the failure are not committed by this sub.
+                ' before the failure are rolled back there.
                 ExecuteBDCommitTRansactionAndCheckPoint()
 
             End If
@@ -274,6 +274,7 @@ Partial Module CreateTables
             ' GetCurrentMethod().Name logs the sub's own name, so a rename needs no string changed
             ' here. The exception is not rethrown: callers get a normal return whether or not the
             ' rows were written, and they cannot tell a failed seed from a successful one.
+            If tableFound Then ExecuteBDRollBackTRansaction()
             InsertErrorLog(System.Reflection.MethodBase.GetCurrentMethod().Name, "Procedure", ex)
 
         End Try

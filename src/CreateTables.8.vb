@@ -51,6 +51,7 @@ Partial Module CreateTables
             dmCommand = Nothing
         Catch exException As Exception
             ' The failure is only logged, and the caller goes on as if the row had been added.
+            If blnTableCreated Then ExecuteBDRollBackTRansaction()
             InsertErrorLog(MethodBase.GetCurrentMethod().Name, "Procedure", exException)
         End Try
     End Sub

@@ -117,7 +117,7 @@ Partial Module CreateTables
             Loop
             ' Index creation and seeding sit inside this branch, so they run only on the run that
             ' creates the table. A table that already exists never gets new indexes here. If
-            ' seeding throws partway, the table stays partly filled, and later runs see it as
+            ' seeding throws partway, the table stays empty, and later runs see it as
             ' existing and do not seed it again.
             If TableExists = False Then
                 sqlStatement = "CREATE TABLE IF NOT EXISTS ADClassDesc ("

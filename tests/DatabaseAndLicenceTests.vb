@@ -29,6 +29,21 @@ Public Class DatabaseAndLicenceTests
     End Sub
 
     <Fact>
+    Public Sub FailedSeedEndsItsTransactionAndLaterWorkIsKept()
+        Dim strFolder As String = StartWithNewDatabase()
+        ' Seeded once more, the Admin row breaks the unique user name inside the seed's transaction.
+        InicializeTAppUsers()
+        Assert.Contains("UNIQUE", ErrorLogText())
+        Assert.Equal({"Password Change"}, LogIn("Secret1!", "Secret1!"))
+        ' The program ends: its connection closes for good.
+        sqlDBConnection.Close()
+        SqliteConnection.ClearAllPools()
+
+        OpenApplicationData(strFolder)
+        Assert.Empty(LogIn("Secret1!"))
+    End Sub
+
+    <Fact>
     Public Sub OperatingModeIsTrialWithoutLicenceAndFreeWithARefusedOne()
         Dim strFolder As String = StartWithNewDatabase()
         Dim strPreviousDirectory As String = Directory.GetCurrentDirectory()
