@@ -188,6 +188,9 @@ Module ADFunctions
         Try
             objForestDomains = objForestToinventory.Domains
             For Each objDomain In objForestDomains
+                ' The forest lists every domain; a child domain is reached from its tree's root
+                ' through the recursion below.
+                If objDomain.Parent IsNot Nothing Then Continue For
                 Call InsertRecords.InsertDomainInformationRecord(objDomain)
                 lstDomainToInventory.Add(objDomain)
 
