@@ -350,9 +350,9 @@ Partial Public Class FrmUsersTestResults
             End Using
 
         Catch ex As Exception
-            ' Errors are logged and not rethrown, so callers receive whatever list was filled
-            ' before the failure.
+            ' Errors are logged and passed on, so a partial list is never shown as complete.
             InsertErrorLog(System.Reflection.MethodBase.GetCurrentMethod.Name, "Procedure", ex)
+            Throw
         End Try
 
         Return TmpList

@@ -327,12 +327,10 @@ Partial Module UsersExecutiveSummary
             End Using
 
         Catch ex As Exception
-            ' Errors are logged and not rethrown. A failure on one user silently drops it and
-            ' every user after it, and the caller cannot tell a partial list from a complete one.
+            ' Errors are logged and passed on, so a partial list is never counted as complete.
             Call InsertErrorLog(System.Reflection.MethodBase.GetCurrentMethod().Name, "Function", ex)
+            Throw
         End Try
-        ' Returns whatever was collected before any failure. This may be empty if the query itself
-        ' failed.
         Return lstUserAttributes
     End Function
 End Module
