@@ -160,7 +160,7 @@ Public Class FrmUserAuthentication
                 TxtbPassword.Focus()
             Else
 
-                If TxtbUserName.Text.Trim.ToUpper = clCurrentAppUser.AppUserName.Trim.ToUpper And String.Equals(TxtbPassword.Text.Trim, clCurrentAppUser.AppUserPassword) Then
+                If TxtbUserName.Text.Trim.ToUpper = clCurrentAppUser.AppUserName.Trim.ToUpper And IsAppUserPassword(TxtbPassword.Text.Trim, clCurrentAppUser.AppUserPassword) Then
                     clCurrentAppUser.AppUserLoggedIn = True
                     Me.Close()
                 Else
@@ -236,7 +236,9 @@ Public Class FrmUserAuthentication
             strSQL = strSQL + ";"
 
             sqlDBCommand = New SqliteCommand(strSQL, sqlDBConnection)
-            sqlDBCommand.Parameters.AddWithValue("@AppUserPassword", strNewPassword)
+            Dim bytSalt(15) As Byte
+            System.Security.Cryptography.RandomNumberGenerator.Create().GetBytes(bytSalt)
+            sqlDBCommand.Parameters.AddWithValue("@AppUserPassword", HashAppUserPassword(strNewPassword, bytSalt))
 
             Dim intValue2 As Long = sqlDBCommand.ExecuteNonQuery()
 
@@ -245,6 +247,25 @@ Public Class FrmUserAuthentication
             Throw
         End Try
     End Sub
+
+    ''' <summary>
+    ''' The stored form of a password: "PBKDF2:" then the salt and the PBKDF2 (SHA-256) hash of the
+    ''' password with it, both in Base64.
+    ''' </summary>
+    Private Function HashAppUserPassword(strPassword As String, bytSalt As Byte()) As String
+        Using pbkdf2Hash As New System.Security.Cryptography.Rfc2898DeriveBytes(strPassword, bytSalt, 100000, System.Security.Cryptography.HashAlgorithmName.SHA256)
+            Return "PBKDF2:" & Convert.ToBase64String(bytSalt) & ":" & Convert.ToBase64String(pbkdf2Hash.GetBytes(32))
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' Checks a password against its stored form. A password stored before it was hashed is
+    ''' compared as it stands.
+    ''' </summary>
+    Private Function IsAppUserPassword(strPassword As String, strStoredPassword As String) As Boolean
+        If Not strStoredPassword.StartsWith("PBKDF2:") Then Return String.Equals(strPassword, strStoredPassword)
+        Return String.Equals(HashAppUserPassword(strPassword, Convert.FromBase64String(strStoredPassword.Split(":"c)(1))), strStoredPassword)
+    End Function
 
     Private Sub FirstTimeLogin()
         Try
@@ -313,13 +334,13 @@ Public Class FrmUserAuthentication
                     Exit Sub
                 End If
 
-                If 0 = String.Equals(TxtbPassword.Text.Trim, clCurrentAppUser.AppUserPassword) Then
+                If 0 = IsAppUserPassword(TxtbPassword.Text.Trim, clCurrentAppUser.AppUserPassword) Then
                     MessageBox.Show("User invalid Password!", "Unsuccessful Password Change", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     TxtbPassword.Focus()
                     Exit Sub
                 End If
 
-                If -1 = String.Equals(TxtbNewPassword.Text.Trim, clCurrentAppUser.AppUserPassword) Then
+                If -1 = IsAppUserPassword(TxtbNewPassword.Text.Trim, clCurrentAppUser.AppUserPassword) Then
                     MessageBox.Show("The new Password cannot be the same as the old one!", "Unsuccessful Password Change", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     TxtbNewPassword.Focus()
                     Exit Sub

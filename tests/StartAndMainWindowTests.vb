@@ -10,6 +10,8 @@ Public Class StartAndMainWindowTests
         Assert.False(clCurrentAppUser.AppUserLoggedIn)
         Assert.Equal({"Password Change"}, LogIn("Secret1!", "Secret1!"))
         Assert.True(clCurrentAppUser.AppUserLoggedIn)
+        ' The database keeps a salted hash, not the password.
+        Assert.DoesNotContain("Secret1!", CStr(QueryScalar("SELECT AppUserPassword FROM AppUsers;")))
 
         ' The next start checks the saved password.
         OpenApplicationData(strFolder)
@@ -17,6 +19,13 @@ Public Class StartAndMainWindowTests
         Assert.False(clCurrentAppUser.AppUserLoggedIn)
         Assert.Empty(LogIn("Secret1!"))
         Assert.True(clCurrentAppUser.AppUserLoggedIn)
+
+        ' A password saved before passwords were hashed is still checked as saved.
+        Using sqlUpdate As New Microsoft.Data.Sqlite.SqliteCommand("UPDATE AppUsers SET AppUserPassword = @AppUserPassword;", sqlDBConnection)
+            sqlUpdate.Parameters.AddWithValue("@AppUserPassword", "Plain1!")
+            sqlUpdate.ExecuteNonQuery()
+        End Using
+        Assert.Empty(LogIn("Plain1!"))
     End Sub
 
     <Fact>
