@@ -53,6 +53,7 @@ Public Class InventoryTests
                                    prcModify.StandardInput.Write("dn: DC=corp,DC=example,DC=test" & vbLf & "changetype: modify" & vbLf & "replace: maxPwdAge" & vbLf & "maxPwdAge: " & strValue & vbLf)
                                    prcModify.StandardInput.Close()
                                    prcModify.WaitForExit()
+                                   Assert.Equal(0, prcModify.ExitCode)
                                End Using
                            End Sub
         SetMaxPwdAge("-9223372036854775808")
